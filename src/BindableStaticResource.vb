@@ -1,0 +1,44 @@
+Imports System.Windows
+Imports System.Windows.Data
+Imports System.Windows.Markup
+
+''' <summary>
+''' This class is intended to allow bindable Term Sheet cell templates to properly obtain data
+''' from their GridControl ancestor. For example, if you bind the ItemSource like this:
+''' ItemSource="{my:BindableResource Binding={Binding AncestorType={x:Type dxg:GridControl},
+''' Path=DataContext.CurrencyDate}}"
+''' Note that the current viewmodel "Currency Date" property, for example, can be found.
+''' This approach is used because the BindingProxy does not work here.
+''' </summary>
+Public Class BindableStaticResource
+    Inherits DynamicResourceExtension
+
+    Public Property Binding As Binding
+
+    Public Sub New()
+    End Sub
+    Public Sub New(binding As Binding)
+        Me.Binding = binding
+    End Sub
+
+    ''' <summary>
+    ''' The attached property exists only so a throwaway DependencyObject can host the binding and
+    ''' hand back its value.
+    ''' </summary>
+    Private Shared ReadOnly DummyProperty As DependencyProperty = DependencyProperty.RegisterAttached("Dummy", GetType(Object), GetType(DependencyObject), New UIPropertyMetadata(Nothing))
+    ''' <summary>
+    ''' The binding is evaluated once, when the markup is loaded. Its value at that moment becomes
+    ''' the resource key, so later changes to the bound property do not change which resource is
+    ''' looked up.
+    ''' </summary>
+    Public Overrides Function ProvideValue(ByVal serviceProvider As System.IServiceProvider) As Object
+        ' The target must be a FrameworkElement, because DirectCast throws for any other target
+        ' type.
+        Dim targetObject As FrameworkElement = DirectCast(DirectCast(serviceProvider.GetService(GetType(IProvideValueTarget)), IProvideValueTarget).TargetObject, FrameworkElement)
+        Binding.Source = targetObject.DataContext
+        Dim dummyObject As New DependencyObject()
+        BindingOperations.SetBinding(dummyObject, DummyProperty, Me.Binding)
+        Me.ResourceKey = dummyObject.GetValue(DummyProperty)
+        Return MyBase.ProvideValue(serviceProvider)
+    End Function
+End Class

@@ -1,0 +1,17 @@
+Namespace Controls
+    ''' <summary>
+    ''' Marked Obsolete, so every use draws a compiler warning.
+    ''' </summary>
+    <Obsolete>
+    Public Class IconButton
+        Inherits Windows.Controls.Button
+
+#Region "Icon DP"
+        Public Property Icon As Object
+        Public Shared Property IconProperty As Windows.DependencyProperty = Windows.DependencyProperty.Register("Icon", GetType(Object), GetType(IconButton))
+#End Region
+
+
+    End Class
+
+End Namespace

@@ -1,0 +1,228 @@
+Imports System.Windows.Controls
+Imports System.Windows.Controls.Primitives
+Imports System.Windows.Data
+
+Imports DevExpress.Xpf.Bars
+Imports DevExpress.Xpf.Core
+
+#Region "Imports"
+
+
+Imports IxbeDor.Controls.PermissionButtons.Classes
+Imports IxbeDor.Controls.PermissionButtons.Interfaces
+Imports System.Windows
+Imports IxbeDor.Interfaces
+
+#End Region
+
+Namespace Controls.PermissionButtons
+
+#Region "Permission Buttons"
+	
+	Friend Class PermissionButton
+		Inherits Button
+		Implements IPermissionButtonBase
+
+		Sub New()
+	
+			' Collapsed by default, so a disallowed button also gives up its layout space.
+			Me.DisallowedVisibilityState = Visibility.Collapsed
+		End Sub
+
+		Public Property DisallowedVisibilityState As Visibility Implements IPermissionButtonBase.DisallowedVisibilityState
+		Public Property VisibilityLock As Boolean Implements IPermissionButtonBase.VisibilityLock
+		
+		Protected ReadOnly Property PermissionCommand As IPermissionCommand
+			Get
+				Return CType(Me.Command, IPermissionCommand)
+			End Get
+		End Property
+		
+		''' <summary>
+		''' Overrides the Command and Visibility metadata for this type only, so command changes are
+		''' hooked and Visibility is coerced.
+		''' </summary>
+		Shared Sub New()
+			Dim pmBase As FrameworkPropertyMetadata
+		
+			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+			
+			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+		End Sub
+
+		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
+			PermissionButtonHelpers.CanExecuteChanged(Me)
+		End Sub
+	End Class
+
+	Friend Class PermissionToggleButton
+		Inherits ToggleButton
+		Implements IPermissionButtonBase
+
+		Sub New()
+	
+			Me.DisallowedVisibilityState = Visibility.Collapsed
+		End Sub
+
+		Public Property DisallowedVisibilityState As Visibility Implements IPermissionButtonBase.DisallowedVisibilityState
+		Public Property VisibilityLock As Boolean Implements IPermissionButtonBase.VisibilityLock
+		
+		Public ReadOnly Property PermissionCommand As IPermissionCommand
+			Get
+				Return CType(Me.Command, IPermissionCommand)
+			End Get
+		End Property
+		
+		''' <summary>
+		''' Same metadata overrides as PermissionButton, registered for the toggle type.
+		''' </summary>
+		Shared Sub New()
+			Dim pmBase As FrameworkPropertyMetadata
+		
+			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+			
+			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+		End Sub
+
+		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
+			PermissionButtonHelpers.CanExecuteChanged(Me)
+		End Sub
+	End Class
+	
+#End Region
+	
+End Namespace
+
+#Region "HelperClasses"
+
+Namespace Controls.PermissionButtons.Classes
+
+	Friend NotInheritable Class PermissionButtonHelpers
+	
+		Private Sub New()
+		End Sub
+
+		Public Shared Sub OnCommandChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
+	
+			Dim permButton As IPermissionButtonBase
+			Dim oldCommand As IPermissionCommand
+			Dim newCommand As IPermissionCommand
+
+			' Only an IPermissionCommand or Nothing is accepted. Any other command type throws.
+			If e.NewValue IsNot Nothing AndAlso Not (TypeOf e.NewValue Is IPermissionCommand) Then
+				Throw New InvalidOperationException("PermissionButton received an incorrect command type")
+			End If
+
+			permButton = CType(dp, IPermissionButtonBase)
+			oldCommand = TryCast(e.OldValue, IPermissionCommand)
+			newCommand = TryCast(e.NewValue, IPermissionCommand)
+
+			' Disconnect
+			If oldCommand IsNot Nothing Then RemoveHandler Input.CommandManager.RequerySuggested, AddressOf permButton.OnCanExecuteChanged
+
+			' Connect
+			If newCommand IsNot Nothing Then
+				' Fire once to be sure we're set when the new command comes into play
+				If newCommand.MayExecute(CType(dp, ButtonBase).CommandParameter) = False Then
+					' Damn straight set visibility property
+					dp.SetValue(UIElement.VisibilityProperty, permButton.DisallowedVisibilityState)
+					' The lock keeps the button at DisallowedVisibilityState through coercion,
+					' even if Visibility is set again later.
+					permButton.VisibilityLock = True
+				End If
+
+				' Subscribe to can execute changed
+				If newCommand.MayExecuteChanges Then AddHandler Input.CommandManager.RequerySuggested, AddressOf permButton.OnCanExecuteChanged
+			End If
+		End Sub
+
+		Public Shared Sub OnVisibilityChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
+			' Don't need this now since AffectsMeasure on visibility property already triggers coervce
+		End Sub
+
+		Public Shared Function CoerceVisibility(dp As DependencyObject, value As Object) As Object
+			Dim permButton As IPermissionButtonBase
+
+			permButton = CType(dp, IPermissionButtonBase)
+
+			' While locked, every incoming Visibility value, whether from a setter, style or
+			' binding, is replaced by DisallowedVisibilityState.
+			If permButton.VisibilityLock Then
+				Return(permButton.DisallowedVisibilityState)
+			Else
+				Return(value)
+			End If
+		End Function
+
+		''' <summary>
+		''' Called on CommandManager.RequerySuggested, which is subscribed only when
+		''' MayExecuteChanges is true. It reads PermissionCommand, so a command must be set.
+		''' </summary>
+		Public Shared Sub CanExecuteChanged(target As IPermissionButtonBase)
+			Dim commandButton As ButtonBase
+
+			commandButton = CType(target, ButtonBase)
+
+			If target.PermissionCommand.MayExecute(commandButton.CommandParameter) Then
+				' Clear the lock before ClearValue. Otherwise CoerceVisibility would force the
+				' disallowed state again when the value is re-evaluated.
+				target.VisibilityLock = False
+				' ClearValue also drops any Visibility that other code set locally, so the button
+				' falls back to its style or default value.
+				commandButton.ClearValue(UIElement.VisibilityProperty)
+			Else
+				' With the lock set, coercion turns any later Visibility value into
+				' DisallowedVisibilityState until the command allows execution again.
+				target.VisibilityLock = True
+
+				' Damn straight set visibility property
+				commandButton.SetValue(UIElement.VisibilityProperty, target.DisallowedVisibilityState)
+			End If
+		End Sub
+
+	End Class
+
+End Namespace
+
+Namespace Controls.Radio.Converters
+
+	''' <summary>
+	''' Shows the item's Value, falling back to Key when Value is Nothing. A Nothing item gives an
+	''' empty string.
+	''' </summary>
+	Friend Class RadioItemConverter
+		Implements IValueConverter
+
+		Public Function Convert(ByVal value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.Convert
+			Dim item As RadioItem
+
+			item = CType(value, RadioItem)
+
+			If value Is Nothing Then
+				Return (String.Empty)
+			Else
+				If item.Value Is Nothing Then
+					Return (item.Key)
+				Else
+					Return (item.Value)
+				End If
+			End If
+		End Function
+
+		''' <summary>
+		''' One-way only: ConvertBack throws, so bindings using this converter must not write back.
+		''' </summary>
+		Public Function ConvertBack(ByVal value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.ConvertBack
+			Throw New NotImplementedException
+		End Function
+	End Class
+
+End Namespace
+
+#End Region

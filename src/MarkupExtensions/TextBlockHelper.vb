@@ -1,0 +1,61 @@
+Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media
+
+Namespace MarkupExtensions
+''' <summary>
+''' Attached AutoToolTip: trims the text with an ellipsis and shows the full text as a tooltip when
+''' it does not fit.
+''' </summary>
+Public Class TextBlockHelper
+	Public Shared ReadOnly AutoToolTipProperty As DependencyProperty = DependencyProperty.RegisterAttached("AutoToolTip", GetType(Boolean), GetType(TextBlockHelper), New PropertyMetadata(False, New PropertyChangedCallback(AddressOf OnAutoToolTipChanged)))
+
+	Public Shared Function GetAutoToolTip(dp As DependencyObject) As Boolean
+		Return CBool(dp.GetValue(AutoToolTipProperty))
+	End Function
+
+	Public Shared Sub SetAutoToolTip(dp As DependencyObject, value As Boolean)
+		dp.SetValue(AutoToolTipProperty, value)
+	End Sub
+
+	Private Shared Sub OnAutoToolTipChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
+		Dim text As TextBlock = DirectCast(dp, TextBlock)
+		If text IsNot Nothing Then
+			If CBool(e.NewValue) Then
+				text.TextTrimming = TextTrimming.CharacterEllipsis
+				ComputeAutoToolTip(text)
+				' Recomputed on every size change so the tooltip follows the current width.
+				AddHandler text.SizeChanged, AddressOf TextBlock_SizeChanged
+				AddHandler text.Unloaded, AddressOf TextBlock_Unloaded
+			Else
+				RemoveHandler text.SizeChanged, AddressOf TextBlock_SizeChanged
+				RemoveHandler text.Unloaded, AddressOf TextBlock_Unloaded
+			End If
+		End If
+	End Sub
+
+	Private Shared Sub TextBlock_SizeChanged(sender As Object, e As SizeChangedEventArgs)
+		ComputeAutoToolTip(DirectCast(sender, TextBlock))
+	End Sub
+
+	Private Shared Sub TextBlock_Unloaded(sender As Object, e As EventArgs)
+		' Unloading drops both handlers. The property value stays set.
+		RemoveHandler DirectCast(sender, TextBlock).Unloaded, AddressOf TextBlock_Unloaded
+		RemoveHandler DirectCast(sender, TextBlock).SizeChanged, AddressOf TextBlock_SizeChanged
+	End Sub
+
+	Private Shared Sub ComputeAutoToolTip(text As TextBlock)
+		Dim ft As New Typeface(text.FontFamily, text.FontStyle, text.FontWeight, text.FontStretch)
+		Dim ftext As New FormattedText(text.Text, CultureInfo.CurrentCulture, text.FlowDirection, ft, text.FontSize, text.Foreground)
+		' Measures the whole text against the Width property. If Width is unset it is NaN, this
+		' comparison is false, and the tooltip is disabled.
+		If ftext.Width > text.Width Then
+			ToolTipService.SetToolTip(text, text.Text)
+		Else
+			' This disables the tooltip service rather than clearing the tooltip.
+			ToolTipService.SetIsEnabled(text, False)
+		End If
+	End Sub
+End Class
+End Namespace

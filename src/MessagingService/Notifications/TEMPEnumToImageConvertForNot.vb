@@ -1,0 +1,45 @@
+Imports System.Globalization
+Imports System.Windows
+Imports System.Windows.Data
+
+Imports EvvaLinCommon.ManagedEnums
+
+Namespace MessagingService.Notifications
+    ''' <summary>
+    ''' Turns a message type into a WPF image source. None and a missing bitmap both yield Nothing.
+    ''' </summary>
+    Public Class TEMPEnumToImageConvertForNot
+        Implements IValueConverter
+
+        Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object _
+            Implements IValueConverter.Convert
+            Dim returnVal As Object
+            Dim messageType As NotificationMessageType = CType(value, NotificationMessageType)
+            If messageType = NotificationMessageType.None Then
+                returnVal = Nothing
+            Else
+                Dim iconBitmap As System.Drawing.Bitmap = ThisTempEnumFunc(messageType)
+                If iconBitmap Is Nothing Then
+                    returnVal = Nothing
+                Else
+                    ' Int32Rect.Empty copies the whole bitmap, and FromEmptyOptions keeps its
+                    ' original pixel size.
+                    returnVal = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(iconBitmap.GetHbitmap(),
+                                                                      IntPtr.Zero, Int32Rect.Empty,
+                                                                      System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+                End If
+            End If
+            Return returnVal
+        End Function
+
+        Public Function ConvertBack(value As Object, targetType As Type, parameter As Object,
+                                    culture As CultureInfo) As Object _
+            Implements IValueConverter.ConvertBack
+            Return Nothing
+        End Function
+
+        Public Function ThisTempEnumFunc(type As NotificationMessageType) As System.Drawing.Bitmap
+            Return Nothing
+        End Function
+    End Class
+End Namespace
