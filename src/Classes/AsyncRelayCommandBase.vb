@@ -95,7 +95,7 @@ Namespace Classes
             ' The run must finish before the requery below can re-enable the command.
             Await Execution.TaskCompletion
 
-            _cancelCommand.NotifyCommandStarting()
+            _cancelCommand.NotifyCommandFinished()
             CommandManager.InvalidateRequerySuggested()
         End Function
 
@@ -139,6 +139,13 @@ Namespace Classes
                 End If
                 _cts = New System.Threading.CancellationTokenSource()
                 CommandManager.InvalidateRequerySuggested()
+            End Sub
+
+            ''' <summary>
+            ''' Ends the executing mark, so cancelling is no longer offered once the run is over.
+            ''' </summary>
+            Public Sub NotifyCommandFinished()
+                _commandExecuting = False
             End Sub
 
             ''' <summary>

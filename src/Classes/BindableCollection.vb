@@ -80,8 +80,8 @@ Namespace Classes
             Next
             SuppressCollectionChanged = cacheSuppressed
             ' Raised after the flag is restored, so listeners get a single Reset for the whole
-            ' swap unless the caller had suppression on.
-            OnCollectionChanged(New System.Collections.Specialized.NotifyCollectionChangedEventArgs(System.Collections.Specialized.NotifyCollectionChangedAction.Reset))
+            ' swap unless the caller had suppression on or asked for a silent swap.
+            If Not silent Then OnCollectionChanged(New System.Collections.Specialized.NotifyCollectionChangedEventArgs(System.Collections.Specialized.NotifyCollectionChangedAction.Reset))
         End Sub
 
         Protected Overrides Sub OnCollectionChanged(e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)

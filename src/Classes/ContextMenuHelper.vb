@@ -87,8 +87,9 @@ Public NotInheritable Class ContextMenuHelper
 
     Private Shared Function Clone(item As IContextMenuItem) As IContextMenuItem
 
-        ' Parent and Children are not copied, so the clone starts with an empty children
-        ' collection. Header and separator subclasses become plain ContextMenuItem instances.
+        ' Children are not copied, so the clone starts with an empty children collection;
+        ' SilentlyAddRange links the sanitized children to it. Header and separator subclasses
+        ' become plain ContextMenuItem instances.
         Return New ContextMenuItem(item.Header, item.Command, item.CommandParameter, item.IsSelected, item.SelectionMode)
     End Function
 
@@ -100,6 +101,10 @@ Public NotInheritable Class ContextMenuHelper
             ' afterwards rather than forced back on.
             Dim originalValue As Boolean = item.Children.SuppressCollectionChanged
             item.Children.SuppressCollectionChanged = True
+            children = children.ToList()
+            For Each child In children
+                child.Parent = item
+            Next
             item.Children.AddRange(children, False)
             item.Children.SuppressCollectionChanged = originalValue
         End If

@@ -26,6 +26,7 @@ Namespace Interfaces
         ''' The silent option on these methods is False by default.
         ''' </summary>
         Sub ReplaceWith(ByVal items As IEnumerable(Of T), Optional ByVal silent As Boolean = False)
+        Shadows Sub Clear(Optional ByVal silent As Boolean = False)
 
     End Interface
 
