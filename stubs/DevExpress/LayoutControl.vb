@@ -14,3 +14,9 @@ Namespace DevExpress.Xpf.LayoutControl
         Inherits WrapPanel
     End Class
 End Namespace
+
+Namespace DevExpress.Xpf.LayoutControl
+    Public Class GroupBox
+        Inherits HeaderedContentControl
+    End Class
+End Namespace
