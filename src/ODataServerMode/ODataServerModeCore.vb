@@ -113,7 +113,7 @@ Namespace ODataServerMode
         ''' </summary>
         Protected Overrides Function GetUniqueValuesInternal(ByVal expression As CriteriaOperator, ByVal maxCount As Integer, ByVal filter As CriteriaOperator) As Object()
             Try
-                Dim queryCore = Me._Source.Where(filter).SelectFieldValues(expression)
+                Dim queryCore = Me._Source.Where(Me.FixedCriteria And filter).SelectFieldValues(expression)
                 Dim resultList = New List(Of Object)()
                 For Each value As Object In queryCore
                     resultList.Add(value)

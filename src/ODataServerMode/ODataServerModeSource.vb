@@ -189,7 +189,7 @@ Namespace ODataServerMode
 
         Private _elementType As Type
 
-        Public Property ElementType As Type
+        Public Property ElementType As Type Implements IODataServerModeFrontEndOwner.ElementType
             Get
                 Return Me._elementType
             End Get
@@ -224,6 +224,12 @@ Namespace ODataServerMode
             End Set
         End Property
 
+        Private ReadOnly Property IODataServerModeFrontEndOwner_Query As IQueryable Implements IODataServerModeFrontEndOwner.Query
+            Get
+                Return Me.Query
+            End Get
+        End Property
+
         Private _isDesignMode As Boolean?
 
         ''' <summary>
@@ -240,19 +246,20 @@ Namespace ODataServerMode
 
         Private _key As String
 
-        Public Property KeyExpression As String
+        Public Property KeyExpression As String Implements IODataServerModeFrontEndOwner.KeyExpression
             Get
                 Return Me._key
             End Get
             Set(ByVal value As String)
                 If Me._internalList IsNot Nothing Then Throw New InvalidOperationException()
                 Me._key = value
+                Me.ForceCatchUp()
             End Set
         End Property
 
         Private _defaultSorting As String
 
-        Public Property DefaultSorting As String
+        Public Property DefaultSorting As String Implements IODataServerModeFrontEndOwner.DefaultSorting
             Get
                 Return Me._defaultSorting
             End Get
@@ -262,12 +269,13 @@ Namespace ODataServerMode
                 If value Is Nothing Then value = String.Empty
                 If Me.DefaultSorting = value Then Return
                 Me._defaultSorting = value
+                Me.ForceCatchUp()
             End Set
         End Property
 
         Private _fixedFilter As CriteriaOperator
 
-        Public Property FixedFilterCriteria As CriteriaOperator
+        Public Property FixedFilterCriteria As CriteriaOperator Implements IODataServerModeFrontEndOwner.FixedFilterCriteria
             Get
                 Return Me._fixedFilter
             End Get

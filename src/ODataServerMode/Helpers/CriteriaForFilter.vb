@@ -98,19 +98,22 @@ Public Class CriteriaForFilter
     End Function
 
     ''' <summary>
-    ''' Returns Nothing unless leftResult is a GetDate call. Year and month parts use the non-strict
-    ''' form of Greater or Less, and only the day part keeps the original operator. Equal to year Y,
+    ''' Returns Nothing unless leftResult is a GetDate call. An ordering compares the year, then the
+    ''' month, then the day, and only the day part keeps the original operator. Equal to year Y,
     ''' month M and day D gives GetYear(x) = Y And GetMonth(x) = M And GetDay(x) = D.
     ''' </summary>
     Private Function CheckGetDateFunction(ByVal originalOperatorType As BinaryOperatorType, ByVal leftResult As CriteriaOperator, ByVal rightResult As CriteriaOperator) As CriteriaOperator
         Dim result As CriteriaOperator = Nothing
         If TypeOf leftResult Is FunctionOperator Then
             Dim operatorType As BinaryOperatorType
+            Dim strictType As BinaryOperatorType = originalOperatorType
             Select Case originalOperatorType
-                Case BinaryOperatorType.Greater
+                Case BinaryOperatorType.Greater, BinaryOperatorType.GreaterOrEqual
                     operatorType = BinaryOperatorType.GreaterOrEqual
-                Case BinaryOperatorType.Less
+                    strictType = BinaryOperatorType.Greater
+                Case BinaryOperatorType.Less, BinaryOperatorType.LessOrEqual
                     operatorType = BinaryOperatorType.LessOrEqual
+                    strictType = BinaryOperatorType.Less
                 Case Else
                     operatorType = originalOperatorType
             End Select
@@ -124,24 +127,24 @@ Public Class CriteriaForFilter
                 If TypeOf rightResult Is OperandValue Then
                     If TypeOf DirectCast(rightResult, OperandValue).Value Is DateTime Then
                         Dim v = CDate(DirectCast(rightResult, OperandValue).Value)
-                        ' Greater and Less take the three-way Or below. For Greater this is (year
-                        ' >= Y And month >= M And day > D) Or (year >= Y And month > M) Or year >
-                        ' Y.
-                        If operatorType = originalOperatorType Then
-                            ' >= =
+                        ' Greater, Less and their OrEqual forms take the three-way Or below. For
+                        ' Greater this is (year >= Y And month >= M And day > D) Or (year >= Y And
+                        ' month > M) Or year > Y; GreaterOrEqual has day >= D.
+                        If operatorType = strictType Then
+                            ' = <>
                             result = Process(New GroupOperator(groupOperator, New CriteriaOperator() {New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New OperandValue(v.Month), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New OperandValue(v.Day), originalOperatorType)}))
                         Else
-                            ' >
-                            result = Process(CriteriaOperator.Or(CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New OperandValue(v.Month), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New OperandValue(v.Day), originalOperatorType)), CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New OperandValue(v.Month), originalOperatorType)), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), originalOperatorType)))
+                            ' > >= < <=
+                            result = Process(CriteriaOperator.Or(CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New OperandValue(v.Month), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New OperandValue(v.Day), originalOperatorType)), CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New OperandValue(v.Month), strictType)), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New OperandValue(v.Year), strictType)))
                         End If
                     End If
                 Else
-                    If operatorType = originalOperatorType Then
-                        ' >= =
+                    If operatorType = strictType Then
+                        ' = <>
                         result = Process(New GroupOperator(groupOperator, New CriteriaOperator() {New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetMonth, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetDay, rightResult), originalOperatorType)}))
                     Else
-                        ' >
-                        result = Process(CriteriaOperator.Or(CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetMonth, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetDay, rightResult), originalOperatorType)), CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetMonth, rightResult), originalOperatorType)), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), originalOperatorType)))
+                        ' > >= < <=
+                        result = Process(CriteriaOperator.Or(CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetMonth, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetDay, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetDay, rightResult), originalOperatorType)), CriteriaOperator.And(New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), operatorType), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetMonth, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetMonth, rightResult), strictType)), New BinaryOperator(New FunctionOperator(FunctionOperatorType.GetYear, fo.Operands(0)), New FunctionOperator(FunctionOperatorType.GetYear, rightResult), strictType)))
                     End If
                 End If
             End If

@@ -1,0 +1,89 @@
+' Stand-in for DevExpress.Data (the DevExpress data library), which is not served: the list-server
+' contract that grids bind to in server mode, and the descriptors handed through it, kept plain.
+Imports System.Collections
+Imports System.Threading
+Imports DevExpress.Data.Filtering
+
+Namespace DevExpress.Data
+    ''' <summary>
+    ''' A list whose rows stay on the server: the grid hands it filter, sorting, grouping and
+    ''' summaries, and asks it for rows, keys, groups and values.
+    ''' </summary>
+    Public Interface IListServer
+        Inherits IList
+
+        Sub Apply(ByVal filterCriteria As CriteriaOperator, ByVal sortInfo As ICollection(Of ServerModeOrderDescriptor), ByVal groupCount As Integer, ByVal groupSummaryInfo As ICollection(Of ServerModeSummaryDescriptor), ByVal totalSummaryInfo As ICollection(Of ServerModeSummaryDescriptor))
+        Event ExceptionThrown As EventHandler(Of ServerModeExceptionThrownEventArgs)
+        Event InconsistencyDetected As EventHandler(Of ServerModeInconsistencyDetectedEventArgs)
+        Function FindIncremental(ByVal expression As CriteriaOperator, ByVal value As String, ByVal startIndex As Integer, ByVal searchUp As Boolean, ByVal ignoreStartRow As Boolean, ByVal allowLoop As Boolean) As Integer
+        Function LocateByValue(ByVal expression As CriteriaOperator, ByVal value As Object, ByVal startIndex As Integer, ByVal searchUp As Boolean) As Integer
+        Function GetGroupInfo(ByVal parentGroup As ListSourceGroupInfo) As List(Of ListSourceGroupInfo)
+        Function GetRowIndexByKey(ByVal key As Object) As Integer
+        Function GetRowKey(ByVal index As Integer) As Object
+        Function GetTotalSummary() As List(Of Object)
+        Function GetUniqueColumnValues(ByVal expression As CriteriaOperator, ByVal maxCount As Integer, ByVal includeFilteredOut As Boolean) As Object()
+        Function GetAllFilteredAndSortedRows() As IList
+        Function PrefetchRows(ByVal groupsToPrefetch As ListSourceGroupInfo(), ByVal cancellationToken As CancellationToken) As Boolean
+        Sub Refresh()
+    End Interface
+
+    Public Interface IListServerHints
+        Sub HintGridIsPaged(ByVal pageSize As Integer)
+        Sub HintMaxVisibleRowsInGrid(ByVal rowsInGrid As Integer)
+    End Interface
+
+    ''' <summary>
+    ''' A data source whose rows are narrowed by a filter of its own.
+    ''' </summary>
+    Public Interface IFilteredDataSource
+        Property Filter As CriteriaOperator
+    End Interface
+
+    ''' <summary>
+    ''' One sort level: the expression sorted by and its direction.
+    ''' </summary>
+    Partial Public Class ServerModeOrderDescriptor
+        Public Sub New(ByVal sortExpression As CriteriaOperator, ByVal isDesc As Boolean)
+            Me.SortExpression = sortExpression
+            Me.IsDesc = isDesc
+        End Sub
+
+        Public ReadOnly Property SortExpression As CriteriaOperator
+        Public ReadOnly Property IsDesc As Boolean
+    End Class
+
+    ''' <summary>
+    ''' One summary: the aggregate and the expression it aggregates.
+    ''' </summary>
+    Partial Public Class ServerModeSummaryDescriptor
+        Public Sub New(ByVal summaryExpression As CriteriaOperator, ByVal summaryType As [Aggregate])
+            Me.SummaryExpression = summaryExpression
+            Me.SummaryType = summaryType
+        End Sub
+
+        Public ReadOnly Property SummaryExpression As CriteriaOperator
+        Public ReadOnly Property SummaryType As [Aggregate]
+    End Class
+
+    Partial Public Class ListSourceGroupInfo
+    End Class
+
+    Partial Public Class ServerModeExceptionThrownEventArgs
+        Inherits EventArgs
+
+        Public Sub New(ByVal exception As Exception)
+            Me.Exception = exception
+        End Sub
+
+        Public ReadOnly Property Exception As Exception
+    End Class
+
+    Partial Public Class ServerModeInconsistencyDetectedEventArgs
+        Inherits EventArgs
+
+        ''' <summary>
+        ''' Set by a handler that deals with the inconsistency itself.
+        ''' </summary>
+        Public Property Handled As Boolean
+    End Class
+End Namespace

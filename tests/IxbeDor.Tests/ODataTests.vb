@@ -1,0 +1,209 @@
+Imports System.ComponentModel
+Imports DevExpress.Data
+Imports DevExpress.Data.Filtering
+Imports DevExpress.Data.Helpers
+Imports IxbeDor.ODataServerMode
+Imports IxbeDor.ODataServerMode.Helpers
+Imports Microsoft.OData.Client
+Imports Xunit
+
+Public Class ODataPerson
+    Public Property Id As Integer
+    Public Property Name As String
+    Public Property Age As Integer
+    Public Property Born As DateTimeOffset?
+End Class
+
+''' <summary>
+''' Rows and criteria shared by the OData tests.
+''' </summary>
+Public MustInherit Class ODataTestBase
+    Protected Shared Function People() As IQueryable
+        Return {New ODataPerson With {.Id = 1, .Name = "Anna", .Age = 30, .Born = New DateTime(2024, 2, 1)},
+                New ODataPerson With {.Id = 2, .Name = "Bob", .Age = 40, .Born = New DateTime(2023, 12, 31)},
+                New ODataPerson With {.Id = 3, .Name = "Carla", .Age = 30, .Born = New DateTime(2024, 1, 15)},
+                New ODataPerson With {.Id = 4, .Name = "Dan", .Age = 20, .Born = New DateTime(2024, 1, 14)},
+                New ODataPerson With {.Id = 5, .Name = "Ella", .Age = 40, .Born = Nothing}}.AsQueryable()
+    End Function
+
+    Protected Shared Function Service() As DataServiceQuery
+        Return New DataServiceContext(New Uri("http://localhost/odata/")).CreateQuery(Of ODataPerson)("People")
+    End Function
+
+    Protected Shared Function Prop(name As String) As CriteriaOperator
+        Return New OperandProperty(name)
+    End Function
+
+    Protected Shared Function Compare(left As CriteriaOperator, value As Object, type As BinaryOperatorType) As CriteriaOperator
+        Return New BinaryOperator(left, New OperandValue(value), type)
+    End Function
+
+    Protected Shared Function Ids(rows As IEnumerable) As Integer()
+        Return rows.Cast(Of ODataPerson)().Select(Function(p) p.Id).ToArray()
+    End Function
+End Class
+
+Public Class ODataLinqHelpersTests
+    Inherits ODataTestBase
+
+    <Fact>
+    Public Sub FilterSortAndPageRunOnAnInMemorySource()
+        Dim query = People().Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)) _
+            .OrderBy({New ServerModeOrderDescriptor(Prop("Age"), True), New ServerModeOrderDescriptor(Prop("Name"), False)}) _
+            .SkipData(1).TakeData(2)
+        Assert.Equal({5, 1}, Ids(query))
+        Assert.Equal(4, People().Where(Compare(Prop("Name"), "Bob", BinaryOperatorType.NotEqual)).CountOfData())
+    End Sub
+
+    <Fact>
+    Public Sub FieldValuesComeWithTheirRowsAndTheirType()
+        Dim result = People().TakeData(2).SelectFieldValuesAndRows(Prop("Name"))
+        Assert.Equal({"Anna", "Bob"}, result.FieldList.Cast(Of String)())
+        Assert.Equal({1, 2}, Ids(result.ElementList))
+        Assert.Equal(GetType(Integer), People().SelectFieldValues(Prop("Age")).ElementType)
+    End Sub
+
+    <Fact>
+    Public Sub GroupsCarryValueCountAndSummaries()
+        Dim summaries = {New ServerModeSummaryDescriptor(Prop("Id"), [Aggregate].Sum), New ServerModeSummaryDescriptor(Prop("Name"), [Aggregate].Max)}
+        Dim rows = People().GroupBy(Prop("Age"), True, 0, 2).SelectSummary(GetType(ODataPerson), summaries).ToList()
+        Assert.Equal(2, rows.Count)
+        Assert.Equal(New Object() {40, 2, 7, "Ella"}, rows(0))
+        Assert.Equal(New Object() {30, 2, 4, "Carla"}, rows(1))
+        Dim total = People().GroupBy(New OperandValue(0), False, 0, 0).SelectSummary(GetType(ODataPerson), {New ServerModeSummaryDescriptor(Prop("Age"), [Aggregate].Avg)}).Single()
+        Assert.Equal(New Object() {0, 5, 32.0}, total)
+    End Sub
+
+    <Fact>
+    Public Sub ADataServiceQueryGetsTheCriteriaAsItsODataRequest()
+        Dim criteria = New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")) And
+            Compare(Prop("Age"), 30, BinaryOperatorType.GreaterOrEqual) And Not New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born"))
+        Dim query = Service().Where(criteria).OrderBy({New ServerModeOrderDescriptor(Prop("Name"), True), New ServerModeOrderDescriptor(Prop("Id"), False)}).SkipData(5).TakeData(10)
+        Assert.Equal("http://localhost/odata/People?$filter=contains(Name,'a') and Age ge 30 and not (Born eq null)&$orderby=Name desc,Id&$skip=5&$top=10", query.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ADateFilterReachesTheServiceAsYearMonthAndDay()
+        Dim query = Service().Where(Compare(New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born")), New DateTime(2024, 1, 15), BinaryOperatorType.Equal))
+        Assert.Equal("http://localhost/odata/People?$filter=year(Born) eq 2024 and month(Born) eq 1 and day(Born) eq 15", query.ToString())
+    End Sub
+End Class
+
+Public Class ODataCriteriaForFilterTests
+    Inherits ODataTestBase
+
+    <Theory>
+    <InlineData(BinaryOperatorType.Greater, New Integer() {1})>
+    <InlineData(BinaryOperatorType.GreaterOrEqual, New Integer() {1, 3})>
+    <InlineData(BinaryOperatorType.Less, New Integer() {2, 4})>
+    <InlineData(BinaryOperatorType.LessOrEqual, New Integer() {2, 3, 4})>
+    <InlineData(BinaryOperatorType.Equal, New Integer() {3})>
+    <InlineData(BinaryOperatorType.NotEqual, New Integer() {1, 2, 4})>
+    Public Sub DateComparisonsKeepTheOrderOfWholeDates(type As BinaryOperatorType, expected As Integer())
+        Dim dated = People().Where(New UnaryOperator(UnaryOperatorType.Not, New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born"))))
+        Dim criteria = Compare(New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born")), New DateTime(2024, 1, 15), type)
+        Assert.Equal(expected, Ids(dated.Where(criteria)))
+    End Sub
+
+    <Fact>
+    Public Sub ANullTestOnADateTestsTheRawValue()
+        Assert.Equal({5}, Ids(People().Where(New FunctionOperator(FunctionOperatorType.IsNull, New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born"))))))
+    End Sub
+End Class
+
+Public Class ODataServerModeCoreTests
+    Inherits ODataTestBase
+
+    <Fact>
+    Public Sub RowsAndUniqueValuesKeepTheFixedFilter()
+        Dim core As New ODataServerModeCore(People(), "Id", Compare(Prop("Age"), 25, BinaryOperatorType.Greater), New ServerModeCoreExtender())
+        core.Apply(New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")), {New ServerModeOrderDescriptor(Prop("Name"), True)}, 0, Nothing, Nothing)
+        Assert.Equal({5, 3, 1}, Ids(core.GetAllFilteredAndSortedRows()))
+        Assert.Equal({30, 40}, core.GetUniqueColumnValues(Prop("Age"), 0, True).Cast(Of Integer)().Distinct().OrderBy(Function(v) v))
+    End Sub
+End Class
+
+Public Class ODataServerModeSourceTests
+    Inherits ODataTestBase
+
+    Private Class Source
+        Inherits ODataServerModeSource
+
+        Public ReadOnly Property Core As ODataServerModeCore
+            Get
+                Return InternalList
+            End Get
+        End Property
+    End Class
+
+    Private Class Owner
+        Implements IODataServerModeFrontEndOwner
+
+        Public Property Ready As Boolean
+        Public Function IsReadyForTakeOff() As Boolean Implements IODataServerModeFrontEndOwner.IsReadyForTakeOff
+            Return Ready
+        End Function
+        Public ReadOnly Property ElementType As Type = GetType(ODataPerson) Implements IODataServerModeFrontEndOwner.ElementType
+        Public ReadOnly Property Query As IQueryable = People() Implements IODataServerModeFrontEndOwner.Query
+        Public ReadOnly Property KeyExpression As String = "Id" Implements IODataServerModeFrontEndOwner.KeyExpression
+        Public ReadOnly Property DefaultSorting As String Implements IODataServerModeFrontEndOwner.DefaultSorting
+        Public ReadOnly Property FixedFilterCriteria As CriteriaOperator = Compare(Prop("Age"), 30, BinaryOperatorType.Equal) Implements IODataServerModeFrontEndOwner.FixedFilterCriteria
+    End Class
+
+    Private Shared Function Resets(src As ODataServerModeSource) As List(Of ListChangedType)
+        Dim events As New List(Of ListChangedType)
+        AddHandler DirectCast(src.GetList(), IBindingList).ListChanged, Sub(s, e) events.Add(e.ListChangedType)
+        Return events
+    End Function
+
+    <Fact>
+    Public Sub TheQuerySetsTypeAndKeyAndBothLockOnceTheCoreExists()
+        Dim src As New Source()
+        Assert.Throws(Of InvalidOperationException)(Function() src.Core)
+        src.Query = Service()
+        Assert.Equal(GetType(ODataPerson), src.ElementType)
+        Assert.Equal("Id", src.KeyExpression)
+        Assert.True(src.IsReadyForTakeOff())
+        Assert.NotNull(src.Core)
+        Assert.Throws(Of InvalidOperationException)(Sub() src.Query = Service())
+        Assert.Throws(Of InvalidOperationException)(Sub() src.KeyExpression = "Name")
+    End Sub
+
+    <Fact>
+    Public Sub KeyAndDefaultSortingChangesReachTheList()
+        Dim src As New ODataServerModeSource() With {.Query = Service()}
+        Dim events = Resets(src)
+        src.DefaultSorting = "Name"
+        src.DefaultSorting = Nothing
+        Assert.Equal("", src.DefaultSorting)
+        src.KeyExpression = "Name"
+        Assert.Equal({ListChangedType.Reset, ListChangedType.Reset, ListChangedType.Reset}, events.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ChangesWaitForTheOutermostEndInit()
+        Dim src As New ODataServerModeSource()
+        Dim events = Resets(src)
+        src.BeginInit()
+        src.BeginInit()
+        src.Query = Service()
+        src.EndInit()
+        Assert.False(src.IsReadyForTakeOff())
+        Assert.Empty(events)
+        src.EndInit()
+        Assert.True(src.IsReadyForTakeOff())
+        Assert.Equal({ListChangedType.PropertyDescriptorChanged, ListChangedType.Reset}, events.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TheFrontEndServesRowsOnlyOnceItsOwnerIsReady()
+        Dim owner As New Owner()
+        Dim list As New ODataServerModeFrontEnd(owner, New ServerModeCoreExtender())
+        Assert.Equal(0, list.Count)
+        owner.Ready = True
+        list.CatchUp()
+        list.Apply(Compare(Prop("Name"), "B", BinaryOperatorType.Greater), {New ServerModeOrderDescriptor(Prop("Name"), False)}, 0, Nothing, Nothing)
+        Assert.Equal({3}, Ids(list))
+        Assert.Equal(3, list.GetRowKey(0))
+    End Sub
+End Class
