@@ -68,6 +68,12 @@ Namespace DevExpress.Data
     Partial Public Class ListSourceGroupInfo
     End Class
 
+    ''' <summary>
+    ''' Stands for a row that is still being loaded.
+    ''' </summary>
+    Partial Public Class NotLoadedObject
+    End Class
+
     Partial Public Class ServerModeExceptionThrownEventArgs
         Inherits EventArgs
 

@@ -83,6 +83,19 @@ Public Class ODataLinqHelpersTests
     End Sub
 
     <Fact>
+    Public Sub GroupsOfADataServiceQueryAreMadeFromTheRowsItsRequestReturns()
+        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
+        Dim asked As String = Nothing
+        AddHandler context.BuildingRequest, Sub(s, e)
+                                                asked = e.RequestUri.ToString()
+                                                Throw New OperationCanceledException()
+                                            End Sub
+        Dim groups = context.CreateQuery(Of ODataPerson)("People").Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)).GroupBy(Prop("Age"), False, 0, 0)
+        Assert.Throws(Of OperationCanceledException)(Sub() groups.SelectSummary(GetType(ODataPerson), {}).ToList())
+        Assert.Equal("http://localhost/odata/People?$filter=Age gt 25", asked)
+    End Sub
+
+    <Fact>
     Public Sub ADateFilterReachesTheServiceAsYearMonthAndDay()
         Dim query = Service().Where(Compare(New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born")), New DateTime(2024, 1, 15), BinaryOperatorType.Equal))
         Assert.Equal("http://localhost/odata/People?$filter=year(Born) eq 2024 and month(Born) eq 1 and day(Born) eq 15", query.ToString())

@@ -29,7 +29,18 @@ Namespace ODataServerMode.Helpers
         ''' </summary>
         Private Function OnClient(ByVal source As IQueryable) As IQueryable
             If Not TypeOf source Is DataServiceQuery Then Return source
-            Return DirectCast(Activator.CreateInstance(GetType(EnumerableQuery(Of )).MakeGenericType(source.ElementType), source), IQueryable)
+            Dim rows = GetType(ODataLinqHelpers).GetMethod(NameOf(RowsOf), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).MakeGenericMethod(source.ElementType)
+            Return Queryable.AsQueryable(DirectCast(rows.Invoke(Nothing, {source}), IEnumerable))
+        End Function
+
+        ''' <summary>
+        ''' The rows of source, read when enumerated, behind an enumerable that is no IQueryable, so
+        ''' that LINQ to objects does not hand the query back to source's provider.
+        ''' </summary>
+        Private Iterator Function RowsOf(Of T)(ByVal source As IEnumerable(Of T)) As IEnumerable(Of T)
+            For Each row In source
+                Yield row
+            Next
         End Function
 
         ''' <summary>
