@@ -90,10 +90,10 @@ Public MustInherit Class ComputerScreenTileMaxToAlternateViewModel
         End Get
     End Property
     ''' <summary>
-    ''' This field is private and never assigned, so ObjectId is 0 unless a subclass overrides
-    ''' ObjectId.
+    ''' Subclasses store the current object here (in Initialize and ChangeContext), so that State
+    ''' moves the state view model that becomes active to it.
     ''' </summary>
-    Private _objectId As Integer
+    Protected _objectId As Integer
 
     Public Overridable ReadOnly Property Category As DataTileCategory Implements Interfaces.IDataTileViewModel.Category
         Get

@@ -24,8 +24,7 @@ Public MustInherit Class ComputerScreenPluginDataTileViewModelBase
 #Region " Protected Declarations "
 
     ''' <summary>
-    ''' Tick reads these fields, while the State setter reads the abstract properties. Subclasses
-    ''' must keep each field and its property pointing at the same view model.
+    ''' Kept for subclasses; Tick and the State setter both read the abstract properties.
     ''' </summary>
     Protected _maximizedViewModel As IDataTileStateViewModel
     Protected _minimizedViewModel As IDataTileStateViewModel
@@ -65,7 +64,7 @@ Public MustInherit Class ComputerScreenPluginDataTileViewModelBase
 #Region " Abstract Methods "
 
     Public MustOverride Sub Initialize(objectHost As EvvaLin.Interfaces.IControlCenter6, computerId As Integer) Implements IComputerScreenPluginDataTileViewModel.Initialize
-    Public MustOverride Function ChangeContext(ComputerId As Integer) As Threading.Tasks.Task Implements IComputerScreenPluginDataTileViewModel.ChangeContext
+    Public MustOverride Function ChangeContext(ComputerId As Integer) As Task Implements IComputerScreenPluginDataTileViewModel.ChangeContext
 
 #End Region ' Abstract Methods
 
@@ -192,16 +191,16 @@ Public MustInherit Class ComputerScreenPluginDataTileViewModelBase
     Public Overridable Sub Tick() Implements IComputerScreenPluginDataTileViewModel.Tick
         Select Case State
             Case DataTileState.Normal
-                If _normalViewModel IsNot Nothing AndAlso Not _normalViewModel.IsLoading Then
-                    _normalViewModel.Tick()
+                If NormalViewModel IsNot Nothing AndAlso Not NormalViewModel.IsLoading Then
+                    NormalViewModel.Tick()
                 End If
             Case DataTileState.Maximized
-                If _maximizedViewModel IsNot Nothing AndAlso Not _maximizedViewModel.IsLoading Then
-                    _maximizedViewModel.Tick()
+                If MaximizedViewModel IsNot Nothing AndAlso Not MaximizedViewModel.IsLoading Then
+                    MaximizedViewModel.Tick()
                 End If
             Case DataTileState.Minimized
-                If _minimizedViewModel IsNot Nothing AndAlso Not _minimizedViewModel.IsLoading Then
-                    _minimizedViewModel.Tick()
+                If MinimizedViewModel IsNot Nothing AndAlso Not MinimizedViewModel.IsLoading Then
+                    MinimizedViewModel.Tick()
                 End If
         End Select
     End Sub

@@ -8,11 +8,11 @@ Namespace Integrations.Interfaces
     Public Interface IComputerScreenDataTileViewModel
         Inherits ITileViewModel
 
-        ReadOnly Property Type As Classes.Constants.DataTileType
-        ReadOnly Property Category As Classes.Constants.DataTileCategory
+        ReadOnly Property Type As IxbeDor.Classes.Constants.DataTileType
+        ReadOnly Property Category As IxbeDor.Classes.Constants.DataTileCategory
 
         ReadOnly Property ShortName As String
-        Property Icon As Classes.Constants.Icons
+        Property Icon As IxbeDor.Classes.Constants.Icons
         Property ComputerId As Integer
 
         ReadOnly Property DataAge As String

@@ -8,16 +8,16 @@ Namespace Integrations.Interfaces
         Inherits ITileViewModel
 
         ReadOnly Property ObjectId As Integer
-        ReadOnly Property Icon As Classes.Constants.Icons
+        ReadOnly Property Icon As IxbeDor.Classes.Constants.Icons
 
         ReadOnly Property MinimizedViewModel As IDataTileStateViewModel
         ReadOnly Property NormalViewModel As IDataTileStateViewModel
         ReadOnly Property MaximizedViewModel As IDataTileStateViewModel
 
-        ReadOnly Property Type As Classes.Constants.DataTileType
-        ReadOnly Property Category As Classes.Constants.DataTileCategory
+        ReadOnly Property Type As IxbeDor.Classes.Constants.DataTileType
+        ReadOnly Property Category As IxbeDor.Classes.Constants.DataTileCategory
 
-        Property State As Classes.Constants.DataTileState
+        Property State As IxbeDor.Classes.Constants.DataTileState
 
         Sub CheckAccessibility()
     End Interface

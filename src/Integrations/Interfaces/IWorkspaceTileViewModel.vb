@@ -16,6 +16,6 @@ Namespace Integrations.Interfaces
 
         Property IsActive As Boolean
         Property IsEnabled As Boolean
-        Property Icon As Classes.Constants.Icons
+        Property Icon As IxbeDor.Classes.Constants.Icons
     End Interface
 End Namespace
