@@ -41,7 +41,7 @@ Namespace Graphs.DataCollection.Repositories
         End Sub
 
         Public Function GetDataCollectionPoints(computerId As Int32, agentId As Int32, period As IDataCollectionPoint.Period) As IEnumerable(Of IDataCollectionPoint) Implements IDataCollectionPointRepository.GetDataCollectionPoints
-            Dim sql As String = vbNullString
+            Dim sql As String = Nothing
             ' An unmapped period throws before any connection is opened.
             If Not _sqlLookupTable.TryGetValue(period, sql) Then
                 Throw New ArgumentException("Invalid period")
