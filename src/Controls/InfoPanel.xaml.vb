@@ -36,7 +36,7 @@ Namespace Controls
 
 
         Public Shared AdditionalContentProperty As DependencyProperty = DependencyProperty.Register("AdditionalContent", GetType(DataTemplate), GetType(InfoPanel))
-        Public Property AdditonalContent As Object
+        Public Property AdditionalContent As Object
             Get
                 Return GetValue(AdditionalContentProperty)
             End Get

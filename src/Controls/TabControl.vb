@@ -7,7 +7,7 @@ Namespace Controls
 
     <Obsolete>
     Public Class LTTabControl
-        Inherits TabControl
+        Inherits System.Windows.Controls.TabControl
 
 
         Public Sub New()

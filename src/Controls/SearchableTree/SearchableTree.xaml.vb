@@ -466,7 +466,7 @@ Public Class SearchableTree
         If _suppressRequestView = False Then
             _suppressRequestView = True
             e.Handled = True
-            Dim targetItem As TreeViewItem = TryCast(sender, TreeViewItem)
+            Dim targetItem As System.Windows.Controls.TreeViewItem = TryCast(sender, System.Windows.Controls.TreeViewItem)
             If targetItem IsNot Nothing Then
                 targetItem.BringIntoView(New Rect(-1000.0, 0.0, targetItem.ActualWidth + 1000.0, targetItem.ActualHeight))
             End If
@@ -505,7 +505,7 @@ Public Class SearchableTree
     ''' selection.
     ''' </summary>
     Private Sub TreeViewItem_Selected(sender As Object, e As RoutedEventArgs)
-        Dim item As ISearchableTreeItem = CType(sender, TreeViewItem).DataContext
+        Dim item As ISearchableTreeItem = CType(sender, System.Windows.Controls.TreeViewItem).DataContext
         If item.Command IsNot Nothing AndAlso item.Command.MayExecute(item.CommandParameter) Then
             item.Command.Execute(item)
         End If

@@ -28,7 +28,7 @@ Public Class SelectedNodeTreeView
     ''' selection.
     ''' </summary>
     Private Sub SIC(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles Me.SelectedItemChanged
-        If e.NewValue IsNot Nothing OrElse TypeOf e.NewValue IsNot LTTreeViewItem Then
+        If e.NewValue IsNot Nothing AndAlso TypeOf e.NewValue Is LTTreeViewItem Then
             SelectedNode = DirectCast(e.NewValue, LTTreeViewItem)
         End If
 

@@ -8,7 +8,7 @@ Namespace Controls.CategoryExplorer.Classes
 ''' </summary>
 Public Class CategoryExplorerObject
     Inherits ViewModelBase
-    Implements CategoryExplorer.Interfaces.ICategoryExplorerObject
+    Implements Interfaces.ICategoryExplorerObject
 
     ''' <summary>
     ''' Children and MenuItems are created once and never replaced, so bindings to them stay valid.

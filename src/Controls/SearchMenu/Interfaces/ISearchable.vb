@@ -58,6 +58,14 @@ Namespace Controls.SearchMenu.Interfaces
         ReadOnly Property Type As Type
     End Interface
 
+    ''' <summary>
+    ''' A result that the menu always lists apart from the searchable tree.
+    ''' </summary>
+    Public Interface ISearchableStatic
+        Inherits ISearchableResult
+
+    End Interface
+
     Public Interface ICountProvider
 
         ReadOnly Property Count As Integer

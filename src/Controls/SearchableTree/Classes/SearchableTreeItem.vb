@@ -79,10 +79,15 @@ Public Class SearchableTreeItem : Inherits ViewModelBase : Implements ISearchabl
         End Set
     End Property
 
-    ''' <summary>
-    ''' Plain auto-property: changing it raises no change notification.
-    ''' </summary>
-    Friend Property IsVisible As Boolean = True Implements ISearchableTreeItem.IsVisible
+    Private _isVisible As Boolean = True
+    Public Property IsVisible As Boolean Implements ISearchableTreeItem.IsVisible
+        Get
+            Return _isVisible
+        End Get
+        Set
+            SetProperty(_isVisible, Value, NameOf(IsVisible))
+        End Set
+    End Property
 
     Private _isSelected As Boolean
     Public Property IsSelected As Boolean Implements ISearchableTreeItem.IsSelected
@@ -156,9 +161,7 @@ Public Class SearchableTreeItem : Inherits ViewModelBase : Implements ISearchabl
             Return _state
         End Get
         Set
-            ' Notification is raised under the name "IsChecked", not "State", so only bindings
-            ' listening for IsChecked are refreshed.
-            SetProperty(_state, Value, "IsChecked")
+            SetProperty(_state, Value, NameOf(State))
         End Set
     End Property
 
@@ -191,19 +194,19 @@ Public Class SearchableTreeItem : Inherits ViewModelBase : Implements ISearchabl
     ''' <summary>
     ''' Defaults mean no icon; subclasses override these three together.
     ''' </summary>
-    Protected Overridable ReadOnly Property HasIcon As Boolean Implements ISearchableTreeItem.HasIcon
+    Public Overridable ReadOnly Property HasIcon As Boolean Implements ISearchableTreeItem.HasIcon
         Get
             Return False
         End Get
     End Property
 
-    Protected Overridable ReadOnly Property IconProviderGuid As Guid Implements ISearchableTreeItem.IconProviderGuid
+    Public Overridable ReadOnly Property IconProviderGuid As Guid Implements ISearchableTreeItem.IconProviderGuid
         Get
             Return Guid.Empty
         End Get
     End Property
 
-    Protected Overridable ReadOnly Property IconValue As Integer Implements ISearchableTreeItem.IconValue
+    Public Overridable ReadOnly Property IconValue As Integer Implements ISearchableTreeItem.IconValue
         Get
             Return 0
         End Get
