@@ -720,6 +720,15 @@ Public Class SearchableTree
         Me.SearchText = CStr(sender)
     End Sub
 
+    ''' <summary>
+    ''' Unless the view model searches on the Enter key only, each change of the text searches.
+    ''' </summary>
+    Private Sub SearchBox_TextChanged(sender As Object, e As TextChangedEventArgs)
+        If ViewModel IsNot Nothing AndAlso Not ViewModel.SearchOnEnterKey Then
+            Me.SearchText = CType(e.OriginalSource, TextBox).Text
+        End If
+    End Sub
+
 #End Region
 #End Region
 End Class
