@@ -101,9 +101,8 @@ Namespace Localization
         Private _syncRoot As New DependencyObject()
 
         ''' <summary>
-        ''' Shared by all instances. The first read of LocalizationService fetches it and subscribes
-        ''' the reading instance to CultureChanged. Removing before adding keeps that instance from
-        ''' being subscribed twice.
+        ''' Shared by all instances and fetched on the first read. Each instance that captures a
+        ''' target subscribes itself to CultureChanged in ProvideValue.
         ''' </summary>
         Private Shared _localizationService As ILocalizationService
 
@@ -111,8 +110,6 @@ Namespace Localization
             Get
                 If _localizationService Is Nothing Then
                     _localizationService = FormLocalizer.LocalizationService
-                    RemoveHandler _localizationService.CultureChanged, AddressOf CultureChangedHandler
-                    AddHandler _localizationService.CultureChanged, AddressOf CultureChangedHandler
                 End If
                 Return _localizationService
             End Get
@@ -152,6 +149,7 @@ Namespace Localization
                     ' LocalizationCategory is used, and the literal "CategoryNotFound" is used
                     ' when none is found.
                     If Me.Category Is Nothing Then Me.Category = If(Me.FindCategory(Me.targetObject), "CategoryNotFound")
+                    AddHandler Me.LocalizationService.CultureChanged, AddressOf CultureChangedHandler
                 End If
             End If
 

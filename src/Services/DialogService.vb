@@ -100,14 +100,12 @@ Namespace Services
         End Sub
 
         ''' <summary>
-        ''' Shared, so the delegate removed here and in SetView is the same one that was added. The
-        ''' view is cleared only if this window is still the service's current view. The associated
-        ''' service must be a DialogService or Nothing; any other IDialogService fails the
-        ''' DirectCast.
+        ''' Added by SetView of this service, so the service is Me. The view is cleared only if
+        ''' this window is still the service's current view.
         ''' </summary>
-        Private Shared Sub ViewClosing_Handler(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub ViewClosing_Handler(ByVal sender As Object, ByVal e As EventArgs)
             Dim win = CType(sender, Window)
-            Dim service = DirectCast(DialogService.GetAssociatedService(win), DialogService)
+            Dim service = Me
             If service IsNot Nothing AndAlso service._view Is win Then
                 service.ClearView()
             End If
@@ -532,7 +530,7 @@ Namespace Services
         ''' match yields an empty ContentPresenter that InitializeView fills with the view model.
         ''' </summary>
         Protected Overridable Function CreateView(viewModel As Object) As Object
-            Dim matchingTemplate = GetDialogServiceTemplates(_view)?.FirstOrDefault(Function(template) Me.IsDataTemplateForObject(template, viewModel))
+            Dim matchingTemplate = If(_view Is Nothing, Nothing, GetDialogServiceTemplates(_view))?.FirstOrDefault(Function(template) Me.IsDataTemplateForObject(template, viewModel))
 
             If matchingTemplate IsNot Nothing Then
                 Return New ContentPresenter With {

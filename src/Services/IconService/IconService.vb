@@ -24,7 +24,7 @@ Namespace Services.IconService
         End Sub
 
         ''' <summary>
-        ''' Gets the singleton instance of the Icon Service.
+        ''' Gets the singleton instance of the Icon Service, with the built-in icons registered.
         ''' </summary>
         Public Shared ReadOnly Property Instance As IconService
             Get
@@ -32,6 +32,7 @@ Namespace Services.IconService
                     SyncLock _lockObject
                         If _instance Is Nothing Then
                             _instance = New IconService()
+                            _instance.Register(New Classes.LTIconProvider())
                         End If
                     End SyncLock
                 End If

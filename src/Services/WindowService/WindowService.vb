@@ -50,7 +50,7 @@ Namespace Services.WindowService
             Types.TryAdd(GetType(Controls.GridControl.Interfaces.IGridControlViewModel), GetType(Controls.GridControl.GridControl))
             Types.TryAdd(GetType(Controls.TreeSelector.Classes.TreeSelectorViewModel), GetType(Controls.TreeSelector.TreeSelector))
             Types.TryAdd(GetType(Controls.ComboBoxSelector.Interfaces.IComboBoxSelectorViewModel), GetType(Controls.ComboBoxSelector.ComboBoxSelector))
-            Types.TryAdd(GetType(DialogServiceTemplates.CredentialsDialogViewModel), GetType(DialogService.Templates.CredentialsDialog))
+            Types.TryAdd(GetType(DialogServiceTemplates.CredentialsDialogViewModel), GetType(IxbeDor.DialogService.Templates.CredentialsDialog))
             Types.TryAdd(GetType(Interfaces.IInputBoxViewModel), GetType(Templates.InputBox))
         End Sub
 
@@ -204,8 +204,8 @@ Namespace Services.WindowService
             }
 
             If Not allowResize Then LContainer.ResizeMode = ResizeMode.NoResize
-            ' The Closed handler disposes registered items, the window's DataContext and its
-            ' Content when they implement IDisposable.
+            ' The Closed handler disposes registered items, the hosted view model and the view
+            ' when they implement IDisposable.
             AddHandler LContainer.Closed, AddressOf Window_Closed_DisposeElements
 
             ' The view is disposed here only after the modal loop has ended and the window has
@@ -466,8 +466,10 @@ Namespace Services.WindowService
             Dim LWindow = DirectCast(sender, Window)
             ' Removed first so a later Loaded event does not lock in a different size.
             RemoveHandler LWindow.Loaded, AddressOf Window_Loaded_SetDimensions
-            If DirectCast(LWindow.Content, FrameworkElement).MinHeight > 0 Then LWindow.MinHeight = LWindow.Height
-            If DirectCast(LWindow.Content, FrameworkElement).MinWidth > 0 Then LWindow.MinWidth = LWindow.Width
+            ' The hosted view is the container's child, or else the window's content.
+            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, DirectCast(LWindow.Content, FrameworkElement))
+            If LView.MinHeight > 0 Then LWindow.MinHeight = LWindow.ActualHeight
+            If LView.MinWidth > 0 Then LWindow.MinWidth = LWindow.ActualWidth
 
         End Sub
         Private Shared Sub Window_Closed_DisposeElements(sender As Object, e As EventArgs)
@@ -491,14 +493,17 @@ Namespace Services.WindowService
                 Cleanups.Remove(LWindow)
             End If
 
-            ' Classic Cleanup Pattern  (override in viewmodel)
-            If LWindow.DataContext IsNot Nothing AndAlso TypeOf LWindow.DataContext Is IDisposable Then
-                DirectCast(LWindow.DataContext, IDisposable).Dispose()
+            ' Classic Cleanup Pattern  (override in viewmodel). The view model is the window's
+            ' DataContext, or else that of the hosted view (the container's child or the content).
+            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, LWindow.Content)
+            Dim LDataContext = If(LWindow.DataContext, TryCast(LView, FrameworkElement)?.DataContext)
+            If LDataContext IsNot Nothing AndAlso TypeOf LDataContext Is IDisposable Then
+                DirectCast(LDataContext, IDisposable).Dispose()
             End If
 
             'If a window or view implements IDisposable, dispose
-            If LWindow.Content IsNot Nothing AndAlso TypeOf LWindow.Content Is IDisposable Then
-                DirectCast(LWindow.Content, IDisposable).Dispose()
+            If LView IsNot Nothing AndAlso TypeOf LView Is IDisposable Then
+                DirectCast(LView, IDisposable).Dispose()
             End If
 
         End Sub

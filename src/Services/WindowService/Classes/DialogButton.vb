@@ -37,7 +37,7 @@ Namespace Services.WindowService.Classes
 
         End Property
 
-        Friend ReadOnly Property CanExecute As Boolean
+        Friend ReadOnly Property CanExecute As Boolean Implements IDialogButton.CanExecute
 
             Get
                 ' With no predicate, the button is always executable. Otherwise the predicate runs

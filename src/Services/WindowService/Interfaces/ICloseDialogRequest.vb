@@ -5,9 +5,10 @@ Namespace Services.WindowService.Interfaces
     ''' </summary>
     Friend Interface ICloseDialogRequest
         ''' <summary>
-        ''' Declares only the close-request delegate and has no members to implement.
+        ''' The close-request delegate; the host window handles CloseRequested.
         ''' </summary>
         Delegate Sub CloseRequestedEventHandler()
+        Event CloseRequested As CloseRequestedEventHandler
     End Interface
 
 End Namespace

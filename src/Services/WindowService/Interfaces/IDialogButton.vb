@@ -8,5 +8,6 @@ Namespace Services.WindowService.Interfaces
         Inherits IDisposable
         ReadOnly Property Header As String
         ReadOnly Property DialogResult As Enums.DialogResult
+        ReadOnly Property CanExecute As Boolean
     End Interface
 End Namespace
