@@ -1,5 +1,2 @@
-Imports System.Runtime.CompilerServices
-
 ' Default styles of the library's lookless controls (the Wizard) are in Themes/Generic.xaml.
 <Assembly: ThemeInfo(ResourceDictionaryLocation.None, ResourceDictionaryLocation.SourceAssembly)>
-<Assembly: InternalsVisibleTo("IxbeDor.Tests")>

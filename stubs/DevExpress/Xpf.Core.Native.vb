@@ -1,10 +1,19 @@
 ' Stand-in for DevExpress WPF core internals (DevExpress.Xpf.Core.Native), which are not served:
-' the message box string ids the library's localizer names.
+' the message box localizer the library's localizer derives from.
+Imports DevExpress.Utils.Localization
+
 Namespace DevExpress.Xpf.Core.Native
-    Public Enum DXMessageBoxStringId
-        Ok
-        Cancel
-        Yes
-        No
-    End Enum
+    ''' <summary>
+    ''' The message box strings; a derived localizer replaces entries in PopulateStringTable.
+    ''' </summary>
+    Partial Public Class DXMessageBoxLocalizer
+        Inherits XtraLocalizer(Of DXMessageBoxStringId)
+
+        Protected Overrides Sub PopulateStringTable()
+            AddString(DXMessageBoxStringId.Ok, "OK")
+            AddString(DXMessageBoxStringId.Cancel, "Cancel")
+            AddString(DXMessageBoxStringId.Yes, "Yes")
+            AddString(DXMessageBoxStringId.No, "No")
+        End Sub
+    End Class
 End Namespace

@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress WPF core (DevExpress.Xpf.Core), which is not served: the windows, message
-' box, theme setting and message box localizer the library names, kept plain.
+' box, theme setting and message box strings the library names, kept plain.
 Imports System.Windows
 Imports System.Windows.Controls
 Imports DevExpress.Mvvm
@@ -7,6 +7,13 @@ Imports DevExpress.Utils.Localization
 Imports DevExpress.Xpf.Core.Native
 
 Namespace DevExpress.Xpf.Core
+    Public Enum DXMessageBoxStringId
+        Ok
+        Cancel
+        Yes
+        No
+    End Enum
+
     Partial Public Class DXWindow
         Inherits Window
 
@@ -86,20 +93,6 @@ Namespace DevExpress.Xpf.Core
             If owner Is Nothing Then Return MessageBox.Show(messageBoxText, caption, button, icon, defaultResult)
             Return MessageBox.Show(owner, messageBoxText, caption, button, icon, defaultResult)
         End Function
-    End Class
-
-    ''' <summary>
-    ''' The message box strings; a derived localizer replaces entries in PopulateStringTable.
-    ''' </summary>
-    Partial Public Class DXMessageBoxLocalizer
-        Inherits XtraLocalizer(Of DXMessageBoxStringId)
-
-        Protected Overrides Sub PopulateStringTable()
-            AddString(DXMessageBoxStringId.Ok, "OK")
-            AddString(DXMessageBoxStringId.Cancel, "Cancel")
-            AddString(DXMessageBoxStringId.Yes, "Yes")
-            AddString(DXMessageBoxStringId.No, "No")
-        End Sub
     End Class
 
     ''' <summary>
