@@ -61,10 +61,17 @@ Namespace EvvaLinCommon.ManagedEnums
         <DisplayText("None")> None = 0
     End Enum
 
+    ''' <summary>
+    ''' The editor kind of an extra field. Each kind goes by two names, both used by the library:
+    ''' String/Text, Combo/Popup and CheckBox/YesNo.
+    ''' </summary>
     Public Enum ExtraFieldType
-        [String]
-        Combo
-        CheckBox
+        [String] = 0
+        Text = 0
+        Combo = 1
+        Popup = 1
+        CheckBox = 2
+        YesNo = 2
     End Enum
 
     Public Enum ExtraFieldTitleType

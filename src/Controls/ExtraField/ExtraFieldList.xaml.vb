@@ -76,6 +76,43 @@ Namespace Controls.ExtraField
 
         End Sub
 
+        ''' <summary>
+        ''' Each field view's event runs the matching command with the field's view model. A view is
+        ''' loaded again after each unload, so its handlers are removed before they are added.
+        ''' </summary>
+        Private Sub Field_Loaded(sender As Object, e As RoutedEventArgs)
+            Dim view As ExtraFieldView = DirectCast(DirectCast(sender, Border).Child, ExtraFieldView)
+            RemoveHandler view.Modified, AddressOf ExtraFieldView_Modified
+            RemoveHandler view.Undo, AddressOf ExtraFieldView_Undo
+            RemoveHandler view.Reset, AddressOf ExtraFieldView_Reset
+            RemoveHandler view.ViewFullEdf, AddressOf ExtraFieldView_ViewFullEdf
+            AddHandler view.Modified, AddressOf ExtraFieldView_Modified
+            AddHandler view.Undo, AddressOf ExtraFieldView_Undo
+            AddHandler view.Reset, AddressOf ExtraFieldView_Reset
+            AddHandler view.ViewFullEdf, AddressOf ExtraFieldView_ViewFullEdf
+        End Sub
+
+        Private Sub ExtraFieldView_Modified(sender As Object, e As RoutedEventArgs)
+            RunCommand(ModifiedCommand, sender)
+        End Sub
+
+        Private Sub ExtraFieldView_Undo(sender As Object, e As RoutedEventArgs)
+            RunCommand(UndoCommand, sender)
+        End Sub
+
+        Private Sub ExtraFieldView_Reset(sender As Object, e As RoutedEventArgs)
+            RunCommand(ResetCommand, sender)
+        End Sub
+
+        Private Sub ExtraFieldView_ViewFullEdf(sender As Object, e As RoutedEventArgs)
+            RunCommand(ViewFullEdfCommand, sender)
+        End Sub
+
+        Private Shared Sub RunCommand(command As ICommand, view As Object)
+            Dim field As Object = DirectCast(view, ExtraFieldView).DataContext
+            If command IsNot Nothing AndAlso command.CanExecute(field) Then command.Execute(field)
+        End Sub
+
 
     End Class
 End Namespace

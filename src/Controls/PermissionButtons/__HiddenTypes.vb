@@ -32,7 +32,7 @@ Namespace Controls.PermissionButtons
 		Public Property DisallowedVisibilityState As Visibility Implements IPermissionButtonBase.DisallowedVisibilityState
 		Public Property VisibilityLock As Boolean Implements IPermissionButtonBase.VisibilityLock
 		
-		Protected ReadOnly Property PermissionCommand As IPermissionCommand
+		Protected ReadOnly Property PermissionCommand As IPermissionCommand Implements IPermissionButtonBase.PermissionCommand
 			Get
 				Return CType(Me.Command, IPermissionCommand)
 			End Get
@@ -70,7 +70,7 @@ Namespace Controls.PermissionButtons
 		Public Property DisallowedVisibilityState As Visibility Implements IPermissionButtonBase.DisallowedVisibilityState
 		Public Property VisibilityLock As Boolean Implements IPermissionButtonBase.VisibilityLock
 		
-		Public ReadOnly Property PermissionCommand As IPermissionCommand
+		Public ReadOnly Property PermissionCommand As IPermissionCommand Implements IPermissionButtonBase.PermissionCommand
 			Get
 				Return CType(Me.Command, IPermissionCommand)
 			End Get

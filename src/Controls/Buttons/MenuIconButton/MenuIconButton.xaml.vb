@@ -57,6 +57,14 @@ Public Class MenuIconButton
             Return
         End If
 
+        ' The parameter is pushed through the whole item tree only when it is non-Nothing. A
+        ' Nothing parameter leaves the values the items already hold.
+        If ViewModel.CommandParameter IsNot Nothing Then
+            For Each child As IContextMenuItem In ViewModel.Children
+                Infect(child)
+            Next
+        End If
+
         ' Items go through ContextMenuHelper.Sanitize. The menu is placed relative to this control
         ' and moved down by Height.
         Dim newMenu As New ContextMenu() With {
@@ -73,14 +81,8 @@ Public Class MenuIconButton
             newMenu.HorizontalOffset = -162 + Me.ActualWidth + DropdownHorizontalOffset
         End If
 
-        ' The parameter is pushed through the whole item tree only when it is non-Nothing. A
-        ' Nothing parameter leaves the values the items already hold.
-        If ViewModel.CommandParameter IsNot Nothing Then
-            For Each child As IContextMenuItem In ViewModel.Children
-                Infect(child)
-            Next
-        End If
-
+        ' Closing by any means, a chosen item or a click elsewhere included, clears the state.
+        AddHandler newMenu.Closed, AddressOf Menu_Closed
         newMenu.IsOpen = True
 
         ' The state is recorded only after the menu opens. Handling the event keeps it from
@@ -91,6 +93,12 @@ Public Class MenuIconButton
 
     End Sub
 
+
+    Private Sub Menu_Closed(sender As Object, e As RoutedEventArgs)
+        RemoveHandler DirectCast(sender, ContextMenu).Closed, AddressOf Menu_Closed
+        _openMenu = Nothing
+        _isMenuOpen = False
+    End Sub
 
     ''' <summary>
     ''' Every MenuItem styled in this control receives this event. Only the handler whose sender is
@@ -139,6 +147,7 @@ Public Class MenuIconButton
             For Each child As IContextMenuItem In ViewModel.Children
                 SetParent(child)
             Next
+            ToggleVisibleState()
             If e.OldValue IsNot Nothing Then
                 RemoveHandler DirectCast(e.OldValue, IMenuIconButtonViewModel).Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
             End If
@@ -157,6 +166,22 @@ Public Class MenuIconButton
         For Each child As IContextMenuItem In ViewModel.Children
             SetParent(child)
         Next
+        ToggleVisibleState()
+    End Sub
+
+    ''' <summary>
+    ''' Without children the button is collapsed or disabled, as EmptyVisibilityState says; with
+    ''' children both are cleared, so styles and bindings apply again.
+    ''' </summary>
+    Private Sub ToggleVisibleState()
+        If ViewModel.Children IsNot Nothing AndAlso ViewModel.Children.Count > 0 Then
+            ClearValue(UIElement.IsEnabledProperty)
+            ClearValue(UIElement.VisibilityProperty)
+        ElseIf ViewModel.EmptyVisibilityState = IMenuIconButtonViewModel.VisibleState.Disabled Then
+            SetValue(UIElement.IsEnabledProperty, False)
+        Else
+            SetValue(UIElement.VisibilityProperty, Visibility.Collapsed)
+        End If
     End Sub
 
     Private Sub MenuIconButton_Loaded(sender As Object, e As EventArgs) Handles Me.Loaded

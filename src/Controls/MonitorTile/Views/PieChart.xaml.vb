@@ -1,16 +1,27 @@
 Imports System.Windows
+Imports IxbeDor.Controls.MonitorTile.Interfaces
 
 Namespace Controls.MonitorTile.Views
 
     Public Class PieChart
 
 
+        ''' <summary>
+        ''' A click on a slice runs the view model's DataPointClickedCommand with the slice's state.
+        ''' </summary>
         Private Sub chart_MouseUp(sender As Object, e As Input.MouseButtonEventArgs)
-
+            Dim hitInfo As DevExpress.Xpf.Charts.ChartHitInfo = chart.CalcHitInfo(e.GetPosition(chart))
+            Dim viewModel = TryCast(DataContext, IStateDataPointsViewModel)
+            If viewModel Is Nothing OrElse hitInfo Is Nothing OrElse hitInfo.SeriesPoint Is Nothing Then Return
+            viewModel.DataPointClickedCommand.Execute(hitInfo.SeriesPoint.Argument)
         End Sub
 
+        ''' <summary>
+        ''' Slices can be clicked, so they show the hand cursor.
+        ''' </summary>
         Private Sub chart_QueryChartCursor(sender As Object, e As DevExpress.Xpf.Charts.QueryChartCursorEventArgs)
-
+            Dim hitInfo As DevExpress.Xpf.Charts.ChartHitInfo = chart.CalcHitInfo(e.Position)
+            If hitInfo IsNot Nothing AndAlso hitInfo.SeriesPoint IsNot Nothing Then e.Cursor = Input.Cursors.Hand
         End Sub
 
         ''' <summary>

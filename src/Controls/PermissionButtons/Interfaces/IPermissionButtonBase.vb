@@ -1,4 +1,5 @@
 Imports System.Windows
+Imports IxbeDor.Interfaces
 
 Namespace Controls.PermissionButtons.Interfaces
     ''' <summary>
@@ -8,6 +9,7 @@ Namespace Controls.PermissionButtons.Interfaces
 
         Property DisallowedVisibilityState As Visibility
         Property VisibilityLock As Boolean
+        ReadOnly Property PermissionCommand As IPermissionCommand
         ''' <summary>
         ''' The signature matches EventHandler so it can subscribe directly to
         ''' ICommand.CanExecuteChanged.

@@ -1,7 +1,7 @@
 Imports IxbeDor.Classes
 Imports IxbeDor.Controls.Buttons.MenuIconButton.Interfaces
 Imports IxbeDor.Interfaces
-Imports IxbeDor.Controls.Buttons.MenuIconButton.Interfaces.IMenuIconButtonViewModel
+Imports VisibleState = IxbeDor.Controls.Buttons.MenuIconButton.Interfaces.IMenuIconButtonViewModel.VisibleState
 
 Namespace Controls.Buttons.MenuIconButton.Classes
 ''' <summary>

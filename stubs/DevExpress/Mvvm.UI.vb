@@ -1,0 +1,31 @@
+' Stand-in for DevExpress MVVM UI helpers (DevExpress.Mvvm.UI), which are not served: the
+' event-args converter base and the tree walk the library names.
+Imports System.Windows
+Imports System.Windows.Media
+
+Namespace DevExpress.Mvvm.UI
+    ''' <summary>
+    ''' Base of converters that turn an event's arguments into a command parameter.
+    ''' </summary>
+    Partial Public MustInherit Class EventArgsConverterBase(Of TArgs)
+        Protected MustOverride Function Convert(sender As Object, args As TArgs) As Object
+    End Class
+
+    Partial Public NotInheritable Class LayoutTreeHelper
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' The visual parents of element, nearest first, up to the root or up to and including
+        ''' stopNode.
+        ''' </summary>
+        Public Shared Iterator Function GetVisualParents(element As DependencyObject, Optional stopNode As DependencyObject = Nothing) As IEnumerable(Of DependencyObject)
+            Dim parent = If(element Is Nothing, Nothing, VisualTreeHelper.GetParent(element))
+            While parent IsNot Nothing
+                Yield parent
+                If parent Is stopNode Then Return
+                parent = VisualTreeHelper.GetParent(parent)
+            End While
+        End Function
+    End Class
+End Namespace
