@@ -66,8 +66,9 @@ Public Class MenuIconButton
         End If
 
         ' Items go through ContextMenuHelper.Sanitize. The menu is placed relative to this control
-        ' and moved down by Height.
+        ' and moved down by Height, and takes the look of the "ContextMenu" resource.
         Dim newMenu As New ContextMenu() With {
+            .Style = DirectCast(Resources("ContextMenu"), ContextMenu).Style,
             .ItemsSource = ContextMenuHelper.Sanitize(ViewModel.Children),
             .PlacementTarget = Me,
             .Placement = System.Windows.Controls.Primitives.PlacementMode.Relative,
