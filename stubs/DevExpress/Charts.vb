@@ -99,3 +99,44 @@ Namespace DevExpress.Xpf.Charts
         Public Property Cursor As Input.Cursor
     End Class
 End Namespace
+
+Namespace DevExpress.Xpf.Charts
+    <ContentProperty("Series")>
+    Partial Public Class XYDiagram2D
+        Inherits Diagram
+
+        Public ReadOnly Property Series As New List(Of Series)
+    End Class
+
+    Partial Public Class Series
+        Public Shared ReadOnly DataSourceProperty As DependencyProperty =
+            DependencyProperty.Register("DataSource", GetType(Object), GetType(Series))
+        Public Shared ReadOnly DisplayNameProperty As DependencyProperty =
+            DependencyProperty.Register("DisplayName", GetType(String), GetType(Series))
+
+        ''' <summary>
+        ''' The items the series draws its points from.
+        ''' </summary>
+        Public Property DataSource As Object
+            Get
+                Return GetValue(DataSourceProperty)
+            End Get
+            Set(value As Object)
+                SetValue(DataSourceProperty, value)
+            End Set
+        End Property
+
+        Public Property DisplayName As String
+            Get
+                Return CStr(GetValue(DisplayNameProperty))
+            End Get
+            Set(value As String)
+                SetValue(DisplayNameProperty, value)
+            End Set
+        End Property
+    End Class
+
+    Partial Public Class LineSeries2D
+        Inherits Series
+    End Class
+End Namespace
