@@ -228,7 +228,7 @@ Namespace Controls
         ''' </summary>
         Public Sub StoreFocusedRowCellDisplayTextAction(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
             Dim CellSelectionView = DirectCast(sender, LTTableView)
-            Dim CellSelectionGrid As GridControl = CellSelectionView.Grid
+            Dim CellSelectionGrid As DevExpress.Xpf.Grid.GridControl = CellSelectionView.Grid
             Dim DxHitInfo As TableViewHitInfo = CellSelectionView.CalcHitInfo(DirectCast(e.OriginalSource, DependencyObject))
             If DxHitInfo.InRowCell Then
                 Try

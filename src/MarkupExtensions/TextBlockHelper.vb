@@ -48,10 +48,10 @@ Public Class TextBlockHelper
 	Private Shared Sub ComputeAutoToolTip(text As TextBlock)
 		Dim ft As New Typeface(text.FontFamily, text.FontStyle, text.FontWeight, text.FontStretch)
 		Dim ftext As New FormattedText(text.Text, CultureInfo.CurrentCulture, text.FlowDirection, ft, text.FontSize, text.Foreground)
-		' Measures the whole text against the Width property. If Width is unset it is NaN, this
-		' comparison is false, and the tooltip is disabled.
-		If ftext.Width > text.Width Then
+		' Measures the whole text against the rendered width.
+		If ftext.Width > text.ActualWidth Then
 			ToolTipService.SetToolTip(text, text.Text)
+			ToolTipService.SetIsEnabled(text, True)
 		Else
 			' This disables the tooltip service rather than clearing the tooltip.
 			ToolTipService.SetIsEnabled(text, False)

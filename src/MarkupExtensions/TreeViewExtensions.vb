@@ -6,6 +6,7 @@ Module TreeViewExtensions
 	''' Yields the item, then its descendants depth-first in pre-order. Every child must be a
 	''' TreeViewItem.
 	''' </summary>
+	<Runtime.CompilerServices.Extension()>
 	Public Iterator Function Flatten(item As TreeViewItem) As IEnumerable
 		Yield item
 

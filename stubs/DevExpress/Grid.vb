@@ -1,21 +1,680 @@
-' Stand-in for DevExpress WPF grid (DevExpress.Xpf.Grid), which is not served: the grid types the
-' library names, kept plain.
+' Stand-in for DevExpress WPF grid (DevExpress.Xpf.Grid, DevExpress.Xpf.Grid.Native), which is not
+' served: the grid types and members the library names, kept plain. The grid keeps its items,
+' columns, selection and filter as state and raises its events when they change; it draws, sorts
+' and filters nothing itself.
+Imports System.Collections
+Imports System.Collections.ObjectModel
+Imports System.Collections.Specialized
+Imports System.ComponentModel
 Imports System.Windows
 Imports System.Windows.Controls
+Imports System.Windows.Input
 Imports System.Windows.Markup
+Imports System.Windows.Media
+Imports DevExpress.Data
+Imports DevExpress.Data.Filtering
+Imports DevExpress.Data.Filtering.Helpers
+Imports DevExpress.Utils
+Imports DevExpress.Xpf.Bars
+Imports DevExpress.Xpf.Core
+Imports DevExpress.Xpf.Editors.Filtering
 
 <Assembly: XmlnsDefinition("http://schemas.devexpress.com/winfx/2008/xaml/grid", "DevExpress.Xpf.Grid")>
 
 Namespace DevExpress.Xpf.Grid
-    Public Class GridControl
+    ''' <summary>
+    ''' Items, selection and filter of a data control. The visible row count follows the items,
+    ''' since the stand-in filters nothing.
+    ''' </summary>
+    Partial Public MustInherit Class DataControlBase
         Inherits Control
+        Implements INotifyPropertyChanged
 
-        Public Property View As Object
+        Public Shared ReadOnly ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("ItemsSource", GetType(Object), GetType(DataControlBase), New PropertyMetadata(Nothing, AddressOf OnItemsSourceChanged))
+        Public Shared ReadOnly SelectedItemsProperty As DependencyProperty = DependencyProperty.Register("SelectedItems", GetType(IList), GetType(DataControlBase))
+        Public Shared ReadOnly SelectedItemProperty As DependencyProperty = DependencyProperty.Register("SelectedItem", GetType(Object), GetType(DataControlBase))
+        Public Shared ReadOnly FilterCriteriaProperty As DependencyProperty = DependencyProperty.Register("FilterCriteria", GetType(CriteriaOperator), GetType(DataControlBase), New PropertyMetadata(Nothing, AddressOf OnFilterCriteriaChanged))
+
+        Public Shared ReadOnly ItemsSourceChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("ItemsSourceChanged", RoutingStrategy.Direct, GetType(RoutedEventHandler), GetType(DataControlBase))
+        Public Shared ReadOnly FilterChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("FilterChanged", RoutingStrategy.Direct, GetType(RoutedEventHandler), GetType(DataControlBase))
+
+        Private _visibleRowCount As Integer
+
+        Public Sub New()
+            SelectedItems = New ObservableCollection(Of Object)()
+        End Sub
+
+        Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+
+        Public Custom Event FilterChanged As RoutedEventHandler
+            AddHandler(value As RoutedEventHandler)
+                [AddHandler](FilterChangedEvent, value)
+            End AddHandler
+            RemoveHandler(value As RoutedEventHandler)
+                [RemoveHandler](FilterChangedEvent, value)
+            End RemoveHandler
+            RaiseEvent(sender As Object, e As RoutedEventArgs)
+            End RaiseEvent
+        End Event
+
+        Public Property ItemsSource As Object
+            Get
+                Return GetValue(ItemsSourceProperty)
+            End Get
+            Set(value As Object)
+                SetValue(ItemsSourceProperty, value)
+            End Set
+        End Property
+
+        Public Property SelectedItems As IList
+            Get
+                Return DirectCast(GetValue(SelectedItemsProperty), IList)
+            End Get
+            Set(value As IList)
+                SetValue(SelectedItemsProperty, value)
+            End Set
+        End Property
+
+        Public Property SelectedItem As Object
+            Get
+                Return GetValue(SelectedItemProperty)
+            End Get
+            Set(value As Object)
+                SetValue(SelectedItemProperty, value)
+            End Set
+        End Property
+
+        Public Property FilterCriteria As CriteriaOperator
+            Get
+                Return DirectCast(GetValue(FilterCriteriaProperty), CriteriaOperator)
+            End Get
+            Set(value As CriteriaOperator)
+                SetValue(FilterCriteriaProperty, value)
+            End Set
+        End Property
+
+        Public Property SupportDomainDataSource As Boolean
+
+        ''' <summary>
+        ''' The component a filter editor edits: the data control itself.
+        ''' </summary>
+        Public ReadOnly Property FilteredComponent As Object
+            Get
+                Return Me
+            End Get
+        End Property
+
+        Public Property VisibleRowCount As Integer
+            Get
+                Return _visibleRowCount
+            End Get
+            Protected Set(value As Integer)
+                If _visibleRowCount = value Then Return
+                _visibleRowCount = value
+                RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(NameOf(VisibleRowCount)))
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Row handles are positions in the items source.
+        ''' </summary>
+        Public Function GetRow(rowHandle As Integer) As Object
+            Dim items = TryCast(ItemsSource, IEnumerable)
+            If items Is Nothing OrElse rowHandle < 0 Then Return Nothing
+            Return items.Cast(Of Object)().ElementAtOrDefault(rowHandle)
+        End Function
+
+        ''' <summary>
+        ''' Counts the items again.
+        ''' </summary>
+        Public Sub RefreshData()
+            Dim items = TryCast(ItemsSource, IEnumerable)
+            VisibleRowCount = If(items Is Nothing, 0, items.Cast(Of Object)().Count())
+        End Sub
+
+        ''' <summary>
+        ''' The view of the data control that holds the element, or Nothing.
+        ''' </summary>
+        Public Shared Function GetActiveView(element As DependencyObject) As DataViewBase
+            Dim current = element
+            While current IsNot Nothing
+                If TypeOf current Is DataViewBase Then Return DirectCast(current, DataViewBase)
+                If TypeOf current Is GridControl Then Return DirectCast(current, GridControl).View
+                current = If(LogicalTreeHelper.GetParent(current), If(TypeOf current Is Visual, VisualTreeHelper.GetParent(current), Nothing))
+            End While
+            Return Nothing
+        End Function
+
+        Private Shared Sub OnItemsSourceChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            Dim control = DirectCast(d, DataControlBase)
+            control.RefreshData()
+            control.RaiseEvent(New RoutedEventArgs(ItemsSourceChangedEvent, control))
+        End Sub
+
+        Private Shared Sub OnFilterCriteriaChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            Dim control = DirectCast(d, DataControlBase)
+            control.RaiseEvent(New RoutedEventArgs(FilterChangedEvent, control))
+        End Sub
+    End Class
+
+    Public Enum MultiSelectMode
+        None
+        Row
+    End Enum
+
+    Public Delegate Sub GridSelectionChangedEventHandler(sender As Object, e As GridSelectionChangedEventArgs)
+    Public Delegate Sub CurrentItemChangedEventHandler(sender As Object, e As CurrentItemChangedEventArgs)
+
+    Public Class GridSelectionChangedEventArgs
+        Inherits RoutedEventArgs
+    End Class
+
+    Public Class CurrentItemChangedEventArgs
+        Inherits RoutedEventArgs
+
+        Public Sub New(oldItem As Object, newItem As Object)
+            Me.OldItem = oldItem
+            Me.NewItem = newItem
+        End Sub
+
+        Public ReadOnly Property OldItem As Object
+        Public ReadOnly Property NewItem As Object
+    End Class
+
+    ''' <summary>
+    ''' The grid: columns, sorting, summaries and one view. Selection changes and current item
+    ''' changes are raised as they happen.
+    ''' </summary>
+    Partial Public Class GridControl
+        Inherits DataControlBase
+
+        Public Shared ReadOnly CurrentItemProperty As DependencyProperty = DependencyProperty.Register("CurrentItem", GetType(Object), GetType(GridControl), New PropertyMetadata(Nothing, AddressOf OnCurrentItemChanged))
+
+        Private _view As DataViewBase
+
+        Public Sub New()
+            AddHandler DirectCast(SelectedItems, INotifyCollectionChanged).CollectionChanged, Sub(s, e) RaiseEvent SelectionChanged(Me, New GridSelectionChangedEventArgs())
+        End Sub
+
+        ''' <summary>
+        ''' The view becomes a logical child of the grid, so it finds the grid's resources and names.
+        ''' </summary>
+        Public Property View As DataViewBase
+            Get
+                Return _view
+            End Get
+            Set(value As DataViewBase)
+                If _view Is value Then Return
+                If _view IsNot Nothing Then
+                    _view.DataControl = Nothing
+                    RemoveLogicalChild(_view)
+                End If
+                _view = value
+                If _view IsNot Nothing Then
+                    AddLogicalChild(_view)
+                    _view.DataControl = Me
+                End If
+            End Set
+        End Property
+
+        Public ReadOnly Property Columns As New ObservableCollection(Of GridColumn)
+        Public ReadOnly Property TotalSummary As New ObservableCollection(Of GridSummaryItem)
+        Public ReadOnly Property SortInfo As New ObservableCollection(Of GridSortInfo)
+        Public Property SelectionMode As MultiSelectMode
+        Public Property AutoExpandAllGroups As Boolean
+
+        Public Property CurrentItem As Object
+            Get
+                Return GetValue(CurrentItemProperty)
+            End Get
+            Set(value As Object)
+                SetValue(CurrentItemProperty, value)
+            End Set
+        End Property
 
         Public Event EndSorting As RoutedEventHandler
+        Public Event SelectionChanged As GridSelectionChangedEventHandler
+        Public Event CurrentItemChanged As CurrentItemChangedEventHandler
+
+        Public Sub SelectItem(rowHandle As Integer)
+            Dim row = GetRow(rowHandle)
+            If row IsNot Nothing AndAlso Not SelectedItems.Contains(row) Then SelectedItems.Add(row)
+        End Sub
+
+        Public Function GetSelectedRowHandles() As Integer()
+            Dim items = TryCast(ItemsSource, IEnumerable)
+            If items Is Nothing Then Return New Integer() {}
+            Dim rows = items.Cast(Of Object)().ToList()
+            Return SelectedItems.Cast(Of Object)().Select(Function(item) rows.IndexOf(item)).Where(Function(handle) handle >= 0).ToArray()
+        End Function
+
+        ''' <summary>
+        ''' The text of the column's field on the focused row.
+        ''' </summary>
+        Public Function GetFocusedRowCellDisplayText(column As ColumnBase) As String
+            Dim row = GetRow(If(View Is Nothing, 0, View.FocusedRowHandle))
+            If row Is Nothing OrElse column Is Nothing Then Return String.Empty
+            Dim prop = row.GetType().GetProperty(column.FieldName)
+            Return If(prop Is Nothing, String.Empty, Convert.ToString(prop.GetValue(row)))
+        End Function
+
+        Public Sub ClearSorting()
+            SortInfo.Clear()
+            For Each column In Columns
+                column.SortOrder = ColumnSortOrder.None
+            Next
+        End Sub
+
+        Protected Overrides ReadOnly Property LogicalChildren As IEnumerator
+            Get
+                Return If(_view Is Nothing, Enumerable.Empty(Of Object)(), {_view}).GetEnumerator()
+            End Get
+        End Property
+
+        Private Shared Sub OnCurrentItemChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            DirectCast(d, GridControl).OnCurrentItemChanged(e.OldValue, e.NewValue)
+        End Sub
+
+        Private Sub OnCurrentItemChanged(oldItem As Object, newItem As Object)
+            RaiseEvent CurrentItemChanged(Me, New CurrentItemChangedEventArgs(oldItem, newItem))
+        End Sub
+    End Class
+
+    Public Class GridSortInfo
+        Public Property FieldName As String
+        Public Property SortOrder As ColumnSortOrder
+    End Class
+
+    Public Class GridSummaryItem
+        Public Property FieldName As String
+    End Class
+
+    ''' <summary>
+    ''' Commands of a view; public and settable, so a view can replace them with its own.
+    ''' </summary>
+    Public Class DataViewCommandsBase
+        Public Property ShowFilterEditor As ICommand
+        Public Property ShowColumnChooser As ICommand
+    End Class
+
+    Public Class DataProviderBase
+        Public Property AutoExpandAllGroups As Boolean
+    End Class
+
+    Public Delegate Sub FilterEditorEventHandler(sender As Object, e As FilterEditorEventArgs)
+
+    Public Class FilterEditorEventArgs
+        Inherits RoutedEventArgs
+
+        Public Sub New(view As DataViewBase, filterControl As FilterControl)
+            MyBase.New(DataViewBase.FilterEditorCreatedEvent, view)
+            Me.FilterControl = filterControl
+        End Sub
+
+        Public ReadOnly Property FilterControl As FilterControl
+    End Class
+
+    ''' <summary>
+    ''' A view of a data control: focus, column chooser, menus, filter editor and search control.
+    ''' </summary>
+    Partial Public MustInherit Class DataViewBase
+        Inherits Control
+
+        Public Shared ReadOnly ColumnHeaderTemplateProperty As DependencyProperty = DependencyProperty.Register("ColumnHeaderTemplate", GetType(DataTemplate), GetType(DataViewBase))
+        Public Shared ReadOnly FocusedRowHandleProperty As DependencyProperty = DependencyProperty.Register("FocusedRowHandle", GetType(Integer), GetType(DataViewBase), New PropertyMetadata(0))
+        Public Shared ReadOnly SearchControlProperty As DependencyProperty = DependencyProperty.Register("SearchControl", GetType(GridSearchControl), GetType(DataViewBase))
+        Public Shared ReadOnly FilterEditorCreatedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("FilterEditorCreated", RoutingStrategy.Direct, GetType(FilterEditorEventHandler), GetType(DataViewBase))
+
+        Public Custom Event FilterEditorCreated As FilterEditorEventHandler
+            AddHandler(value As FilterEditorEventHandler)
+                [AddHandler](FilterEditorCreatedEvent, value)
+            End AddHandler
+            RemoveHandler(value As FilterEditorEventHandler)
+                [RemoveHandler](FilterEditorCreatedEvent, value)
+            End RemoveHandler
+            RaiseEvent(sender As Object, e As FilterEditorEventArgs)
+            End RaiseEvent
+        End Event
+
+        Public Property DataControl As DataControlBase
+        Public ReadOnly Property Commands As New DataViewCommandsBase
+        Public ReadOnly Property DataProviderBase As New DataProviderBase
+        Public ReadOnly Property ColumnMenuCustomizations As New ObservableCollection(Of IBarManagerControllerAction)
+        Public ReadOnly Property RowCellMenuCustomizations As New ObservableCollection(Of IBarManagerControllerAction)
+        Public ReadOnly Property MRUFilters As New ObservableCollection(Of CriteriaOperatorInfo)
+        Public Property ColumnChooserState As DefaultColumnChooserState = New DefaultColumnChooserState()
+        Public Property IsColumnChooserVisible As Boolean
+        Public Property IsLockUpdateColumnsLayout As Boolean
+
+        Public Property ColumnHeaderTemplate As DataTemplate
+            Get
+                Return DirectCast(GetValue(ColumnHeaderTemplateProperty), DataTemplate)
+            End Get
+            Set(value As DataTemplate)
+                SetValue(ColumnHeaderTemplateProperty, value)
+            End Set
+        End Property
+
+        Public Property FocusedRowHandle As Integer
+            Get
+                Return CInt(GetValue(FocusedRowHandleProperty))
+            End Get
+            Set(value As Integer)
+                SetValue(FocusedRowHandleProperty, value)
+            End Set
+        End Property
+
+        Public Property SearchControl As GridSearchControl
+            Get
+                Return DirectCast(GetValue(SearchControlProperty), GridSearchControl)
+            End Get
+            Set(value As GridSearchControl)
+                SetValue(SearchControlProperty, value)
+            End Set
+        End Property
+
+        Public Sub ShowColumnChooser()
+            IsColumnChooserVisible = True
+        End Sub
+
+        Public Sub HideColumnChooser()
+            IsColumnChooserVisible = False
+        End Sub
+
+        Public Sub ShowPrintPreviewDialog(owner As Window)
+            Throw New NotSupportedException("Printing is not part of the grid stand-in.")
+        End Sub
+
+        Public Sub ExportToXlsx(filePath As String)
+            Throw New NotSupportedException("Export is not part of the grid stand-in.")
+        End Sub
+
+        ''' <summary>
+        ''' A command parameter names a column as the column itself or by its field name.
+        ''' </summary>
+        Protected Function GetColumnByCommandParameter(commandParameter As Object) As ColumnBase
+            If TypeOf commandParameter Is ColumnBase Then Return DirectCast(commandParameter, ColumnBase)
+            Dim grid = TryCast(DataControl, GridControl)
+            If grid Is Nothing OrElse Not TypeOf commandParameter Is String Then Return Nothing
+            Return grid.Columns.FirstOrDefault(Function(c) c.FieldName = DirectCast(commandParameter, String))
+        End Function
+
+        Protected Overridable Sub OnDataChanged(rebuildVisibleColumns As Boolean)
+        End Sub
+
+        Protected Overridable Sub UpdateGridControlColumnProvider()
+        End Sub
+    End Class
+
+    Partial Public MustInherit Class GridViewBase
+        Inherits DataViewBase
+
+        Public ReadOnly Property Grid As GridControl
+            Get
+                Return TryCast(DataControl, GridControl)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The grid's visible columns in their visible order.
+        ''' </summary>
+        Public ReadOnly Property VisibleColumns As IList(Of ColumnBase)
+            Get
+                If Grid Is Nothing Then Return New List(Of ColumnBase)()
+                Return Grid.Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).Cast(Of ColumnBase)().ToList()
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Filter columns are created per grid column for the filter editor.
+        ''' </summary>
+        Protected Overridable Function CreateFilterColumn(column As ColumnBase, useDomainDataSourceRestrictions As Boolean, useWcfSource As Boolean) As GridFilterColumn
+            Return New GridFilterColumn(column, useDomainDataSourceRestrictions, useWcfSource)
+        End Function
+    End Class
+
+    Public Delegate Sub RowDoubleClickEventHandler(sender As Object, e As RowDoubleClickEventArgs)
+
+    Public Class RowDoubleClickEventArgs
+        Inherits RoutedEventArgs
+
+        Public Sub New(changedButton As MouseButton)
+            Me.ChangedButton = changedButton
+        End Sub
+
+        Public ReadOnly Property ChangedButton As MouseButton
+    End Class
+
+    Public Class TableViewHitInfo
+        Public Property Column As ColumnBase
+        Public Property InRow As Boolean
+        Public Property InRowCell As Boolean
+    End Class
+
+    Partial Public Class TableView
+        Inherits GridViewBase
+
+        Public Property AutoWidth As Boolean
+
+        Public Event RowDoubleClick As RowDoubleClickEventHandler
+
+        ''' <summary>
+        ''' The stand-in draws no rows, so nothing is ever hit.
+        ''' </summary>
+        Public Function CalcHitInfo(element As DependencyObject) As TableViewHitInfo
+            Return New TableViewHitInfo()
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' A column. Hiding it calls OnVisibleChanged.
+    ''' </summary>
+    Partial Public MustInherit Class ColumnBase
+        Inherits FrameworkContentElement
+        Implements IDataColumnInfo
+
+        Public Shared ReadOnly VisibleProperty As DependencyProperty = DependencyProperty.Register("Visible", GetType(Boolean), GetType(ColumnBase), New PropertyMetadata(True, AddressOf OnVisiblePropertyChanged))
+
+        Public Property Header As Object
+        Public Property FieldName As String Implements IDataColumnInfo.FieldName
+        Public Property Width As Double = Double.NaN
+        Public Property MinWidth As Double
+        Public Property VisibleIndex As Integer = -1
+        Public Property SortOrder As ColumnSortOrder
+        Public Property AllowSorting As DefaultBoolean
+        Public Property AllowPrinting As Boolean = True
+        Public Property AllowSearchPanel As DefaultBoolean
+        Public Property ShowInColumnChooser As Boolean = True
+        Public Property ActualHeaderWidth As Double = Double.NaN
+
+        Public Property Visible As Boolean
+            Get
+                Return CBool(GetValue(VisibleProperty))
+            End Get
+            Set(value As Boolean)
+                SetValue(VisibleProperty, value)
+            End Set
+        End Property
+
+        Protected Overridable Sub OnVisibleChanged()
+        End Sub
+
+        Private Shared Sub OnVisiblePropertyChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            DirectCast(d, ColumnBase).OnVisibleChanged()
+        End Sub
+    End Class
+
+    Partial Public Class GridColumn
+        Inherits ColumnBase
+    End Class
+
+    ''' <summary>
+    ''' Keeps the search text; each change rebuilds the filter criteria.
+    ''' </summary>
+    Partial Public Class GridSearchControl
+        Inherits Control
+
+        Public Shared ReadOnly ViewProperty As DependencyProperty = DependencyProperty.Register("View", GetType(DataViewBase), GetType(GridSearchControl))
+        Public Shared ReadOnly SearchTextProperty As DependencyProperty = DependencyProperty.Register("SearchText", GetType(String), GetType(GridSearchControl), New PropertyMetadata(Nothing, AddressOf OnSearchTextChanged))
+        Public Shared ReadOnly FilterCriteriaProperty As DependencyProperty = DependencyProperty.Register("FilterCriteria", GetType(CriteriaOperator), GetType(GridSearchControl))
+
+        Public Property View As DataViewBase
+            Get
+                Return DirectCast(GetValue(ViewProperty), DataViewBase)
+            End Get
+            Set(value As DataViewBase)
+                SetValue(ViewProperty, value)
+            End Set
+        End Property
+
+        Public Property SearchText As String
+            Get
+                Return DirectCast(GetValue(SearchTextProperty), String)
+            End Get
+            Set(value As String)
+                SetValue(SearchTextProperty, value)
+            End Set
+        End Property
+
+        Public Property FilterCriteria As CriteriaOperator
+            Get
+                Return DirectCast(GetValue(FilterCriteriaProperty), CriteriaOperator)
+            End Get
+            Set(value As CriteriaOperator)
+                SetValue(FilterCriteriaProperty, value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Applies the current search text again.
+        ''' </summary>
+        Public Sub UpdateColumnProvider()
+            UpdateFilterCriteria()
+        End Sub
+
+        Protected Overridable Sub UpdateFilterCriteria()
+        End Sub
+
+        Private Shared Sub OnSearchTextChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
+            DirectCast(d, GridSearchControl).UpdateFilterCriteria()
+        End Sub
+    End Class
+
+    Public Class GridFilterColumn
+        Inherits FilterColumn
+
+        Public Sub New(column As ColumnBase, useDomainDataSourceRestrictions As Boolean, useWcfSource As Boolean)
+            FieldName = column?.FieldName
+        End Sub
+    End Class
+
+    Public Class FilterPanelControl
+        Inherits FilterPanelControlBase
+    End Class
+
+    Public Interface ISupportDragDropColumnHeader
+        Inherits ISupportDragDrop
+    End Interface
+
+    Public Class BaseGridHeader
+        Inherits ContentControl
+    End Class
+
+    Public Class GridColumnHeader
+        Inherits BaseGridHeader
+        Implements ISupportDragDropColumnHeader
+
+        Protected Overridable Sub UpdateHeaderContainer()
+        End Sub
     End Class
 
     Public Class ColumnHeaderDockPanel
         Inherits DockPanel
+    End Class
+
+    Public Class RowData
+        Public Property IsSelected As Boolean
+    End Class
+
+    Public Class LightweightCellEditor
+        Inherits ContentControl
+
+        Public Property RowData As RowData
+    End Class
+
+    Public Enum FilterByColumnsMode
+        [Default]
+    End Enum
+
+    ''' <summary>
+    ''' The columns search runs over, attached to a data control.
+    ''' </summary>
+    Public Class GridControlColumnProviderBase
+        Inherits DependencyObject
+
+        Public Shared ReadOnly ColumnProviderProperty As DependencyProperty = DependencyProperty.RegisterAttached("ColumnProvider", GetType(GridControlColumnProviderBase), GetType(GridControlColumnProviderBase))
+
+        Public Shared Sub SetColumnProvider(element As DependencyObject, value As GridControlColumnProviderBase)
+            If value IsNot Nothing Then value.DataControlBase = TryCast(element, DataControlBase)
+            element.SetValue(ColumnProviderProperty, value)
+        End Sub
+
+        Public Shared Function GetColumnProvider(element As DependencyObject) As GridControlColumnProviderBase
+            Return DirectCast(element.GetValue(ColumnProviderProperty), GridControlColumnProviderBase)
+        End Function
+
+        Public Property DataControlBase As DataControlBase
+        Public Property FilterByColumnsMode As FilterByColumnsMode
+        Public Property AllowColumnsHighlighting As Boolean = True
+        Public Property AllowTextHighlighting As Boolean = True
+        Public Property AllowGridExtraFilter As Boolean = True
+        Public ReadOnly Property Columns As IList = New List(Of ColumnBase)
+
+        ''' <summary>
+        ''' Takes the grid's visible columns that allow search.
+        ''' </summary>
+        Protected Sub UpdateColumnNameCollection()
+            Columns.Clear()
+            Dim grid = TryCast(DataControlBase, GridControl)
+            If TryCast(grid?.View, GridViewBase) Is Nothing Then Return
+            For Each column In DirectCast(grid.View, GridViewBase).VisibleColumns.Where(Function(c) c.AllowSearchPanel <> DefaultBoolean.False)
+                Columns.Add(column)
+            Next
+        End Sub
+    End Class
+End Namespace
+
+Namespace DevExpress.Xpf.Grid.Native
+    Public Class GridDragDropElementHelper
+        Inherits DragDropElementHelper
+
+        Public Sub New(supportDragDrop As ISupportDragDropColumnHeader, Optional isRelativeMode As Boolean = True)
+            MyBase.New(supportDragDrop, isRelativeMode)
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' Row selection of a view; select-all selects every row of its data control.
+    ''' </summary>
+    Public Class SelectionStrategyRow
+        Public Sub New(view As DataViewBase)
+            Me.View = view
+        End Sub
+
+        Protected ReadOnly Property View As DataViewBase
+
+        Protected Overridable ReadOnly Property IsServerMode As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Public Overridable Sub SelectAll()
+            Dim grid = TryCast(View?.DataControl, GridControl)
+            If grid Is Nothing Then Return
+            For handle = 0 To grid.VisibleRowCount - 1
+                grid.SelectItem(handle)
+            Next
+        End Sub
     End Class
 End Namespace

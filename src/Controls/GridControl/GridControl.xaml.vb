@@ -311,7 +311,7 @@ Public Class GridControl
         End If
 
         ''Filter Editor
-        If ViewModel.ColumnMenuItems.HasFlag(ColumnMenuItem.FilterEditor) Then contextLinks.Add(New ContextMenuItem("Filter Editor", MainTableView.ShowFilterEditorCommand, DirectCast(sender, ColumnHeaderDockPanel).DataContext, False, IContextMenuItem.SubItemSelectionMode.None))
+        If ViewModel.ColumnMenuItems.HasFlag(ColumnMenuItem.FilterEditor) Then contextLinks.Add(New ContextMenuItem("Filter Editor", MainTableView.ShowFilterEditorCommand, DirectCast(sender, [Overrides].ColumnHeaderDockPanel).DataContext, False, IContextMenuItem.SubItemSelectionMode.None))
 
         ''Clear filter
         If Not MainGridControl.FilterCriteria Is Nothing Then contextLinks.Add(New ContextMenuItem("Clear Filter", MainTableView.ClearFilterCommand, Nothing, False, IContextMenuItem.SubItemSelectionMode.None))
@@ -321,6 +321,7 @@ Public Class GridControl
         Dim headerMenu = New ContextMenu()
         headerMenu.PlacementTarget = TryCast(sender, UIElement)
 
+        headerMenu.ItemContainerStyle = TryCast(FindResource("GridControl.ContextMenuItemStyle"), Style)
         headerMenu.ItemsSource = contextLinks
         headerMenu.IsOpen = True
     End Sub

@@ -1,5 +1,5 @@
 Imports DevExpress.Xpf.Grid
-Imports IxbeDor.Enums
+Imports IxbeDor.Controls.GridControl.Enums
 Imports System.Windows
 Imports DevExpress.Data
 

@@ -5,7 +5,7 @@ Imports IxbeDor.Controls.EmptyResultSetIndicator.Interfaces
 Imports IxbeDor.Controls.ComboButton.Interfaces
 Imports System.Linq
 Imports System.Windows.Input
-Imports IxbeDor.Enums
+Imports IxbeDor.Controls.GridControl.Enums
 
 Namespace Controls.GridControl.Classes
 
@@ -56,7 +56,7 @@ Namespace Controls.GridControl.Classes
                        Optional infiniteScrolling As Boolean = False)
             MyBase.New(guid, columns, columnMenuItems, allowMultiSelect, isSearchCollapsable, infiniteScrolling)
             ' This subscribes to the collection instance present at construction. Each add, remove
-            ' or clear on that instance is reported as an ItemCount change.
+            ' or clear on that instance is reported as a TotalItemCount change.
             AddHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
             ' Without a factory, a default ViewFinderFactory supplies the string-keyed cell view
             ' finder.
@@ -98,7 +98,7 @@ Namespace Controls.GridControl.Classes
 #End Region
 
         Private Sub Items_CollectionChanged(ByVal sender As Object, ByVal e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)
-            NotifyPropertyChanged("ItemCount")
+            NotifyPropertyChanged("TotalItemCount")
         End Sub
 
         Private disposedValue As Boolean
@@ -201,7 +201,7 @@ Namespace Controls.GridControl.Classes
 
 #Region "Properties"
         Private _isSearchCollapsable As Boolean
-        Public ReadOnly Property IsSearchCollapsible As Boolean
+        Public ReadOnly Property IsSearchCollapsible As Boolean Implements IGridControlViewModel.IsSearchCollapsible
             Get
                 Return _isSearchCollapsable
             End Get
@@ -276,7 +276,7 @@ Namespace Controls.GridControl.Classes
         End Property
 
         Private _multiSelect As Boolean = True
-        Public ReadOnly Property AllowMultiSelect As Boolean
+        Public ReadOnly Property AllowMultiSelect As Boolean Implements IGridControlViewModel.AllowMultiSelect
             Get
                 Return _multiSelect
             End Get

@@ -51,6 +51,10 @@ Namespace Controls.GridControl.Interfaces
         ''' Asynchronous, so callers await the task before reading the items.
         ''' </summary>
         Function GetItems() As Task(Of IEnumerable(Of T))
+
+        ReadOnly Property Items As IBindableCollection(Of T)
+        ReadOnly Property Selection As IBindableCollection(Of T)
+        Property DetailsViewFinder As Services.ViewFinder.Interfaces.ISingleViewFinder(Of T)
     End Interface
 
     ''' <summary>
@@ -65,6 +69,10 @@ Namespace Controls.GridControl.Interfaces
         Property IsLoaded As Boolean
 
         Function GetCount() As Task(Of Integer)
+    End Interface
+
+    Public Interface IVolatileGridControlViewModel(Of T)
+        Inherits IVolatileGridControlViewModel, IGridControlViewModel(Of T)
     End Interface
 
     Public Interface IVisibileGridControlViewModel

@@ -181,6 +181,7 @@ Friend Class TableView
 
             items.AddRange(ConstantRowMenuItems)
 
+            cm.ItemContainerStyle = TryCast(TryFindResource("GridControl.ContextMenuItemStyle"), Style)
             cm.ItemsSource = ContextMenuHelper.Sanitize(items)
             cm.Visibility = System.Windows.Visibility.Visible
         End If
@@ -238,7 +239,7 @@ Friend Class TableView
     Private Sub ShowColumnChooserAction(ByVal param As Object)
         ' The size is read from the current state before it is replaced. For example, an 800x600
         ' view with a 200x300 chooser gives the location (300,150).
-        ColumnChooserState = New ColumnChooserState() With {.Location = New Point(Me.ActualWidth / 2 - ColumnChooserState.Width / 2, Me.ActualHeight / 2 - ColumnChooserState.Height / 2)}
+        ColumnChooserState = New ColumnChooserState() With {.Location = New Point(Me.ActualWidth / 2 - ColumnChooserState.Size.Width / 2, Me.ActualHeight / 2 - ColumnChooserState.Size.Height / 2)}
         ShowColumnChooser()
     End Sub
 
@@ -488,7 +489,7 @@ Friend Class TableView
 
     #End Region
 
-    Protected Overrides Function CreateFilterColumn(ByVal column As ColumnBase, ByVal useDomainDataSourceRestrictions As Boolean, ByVal useWcfSource As Boolean) As GridFilterColumn
+    Protected Overrides Function CreateFilterColumn(ByVal column As ColumnBase, ByVal useDomainDataSourceRestrictions As Boolean, ByVal useWcfSource As Boolean) As DevExpress.Xpf.Grid.GridFilterColumn
         Return New GridFilterColumn(column, useDomainDataSourceRestrictions, useWcfSource)
     End Function
 End Class

@@ -26,7 +26,11 @@ End Class
 Friend Class GridFilterColumn
     Inherits DevExpress.Xpf.Grid.GridFilterColumn
 
-    Private Shared ReadOnly _allowedClauses As IEnumerable(Of DevExpress.Data.Filtering.Helpers.ClauseType)
+    Private Shared ReadOnly _allowedClauses As IEnumerable(Of DevExpress.Data.Filtering.Helpers.ClauseType) = {
+        DevExpress.Data.Filtering.Helpers.ClauseType.Equals, DevExpress.Data.Filtering.Helpers.ClauseType.DoesNotEqual,
+        DevExpress.Data.Filtering.Helpers.ClauseType.Less, DevExpress.Data.Filtering.Helpers.ClauseType.LessOrEqual,
+        DevExpress.Data.Filtering.Helpers.ClauseType.Greater, DevExpress.Data.Filtering.Helpers.ClauseType.GreaterOrEqual,
+        DevExpress.Data.Filtering.Helpers.ClauseType.Contains}
 
     Public Sub New(column As ColumnBase, useDomainDataSourceRestrictions As Boolean, useWcfSource As Boolean)
         MyBase.New(column, useDomainDataSourceRestrictions, useWcfSource)
