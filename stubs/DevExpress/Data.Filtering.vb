@@ -16,6 +16,13 @@ Namespace DevExpress.Data.Filtering
         IsNull
     End Enum
 
+    ''' <summary>
+    ''' How searched text is matched.
+    ''' </summary>
+    Public Enum FilterCondition
+        Contains
+    End Enum
+
     Public Enum GroupOperatorType
         [And]
         [Or]

@@ -241,6 +241,22 @@ Namespace DevExpress.Xpf.Grid
             If row IsNot Nothing AndAlso Not SelectedItems.Contains(row) Then SelectedItems.Add(row)
         End Sub
 
+        ''' <summary>
+        ''' The handle of the first row whose field holds the value, or Integer.MinValue (no row).
+        ''' </summary>
+        Public Function FindRowByValueAsync(fieldName As String, value As Object) As System.Threading.Tasks.Task(Of Integer)
+            Dim items = TryCast(ItemsSource, IEnumerable)
+            Dim handle = 0
+            If items IsNot Nothing Then
+                For Each row In items
+                    Dim field = If(row Is Nothing, Nothing, row.GetType().GetProperty(fieldName))
+                    If field IsNot Nothing AndAlso Object.Equals(field.GetValue(row), value) Then Return System.Threading.Tasks.Task.FromResult(handle)
+                    handle += 1
+                Next
+            End If
+            Return System.Threading.Tasks.Task.FromResult(Integer.MinValue)
+        End Function
+
         Public Function GetSelectedRowHandles() As Integer()
             Dim items = TryCast(ItemsSource, IEnumerable)
             If items Is Nothing Then Return New Integer() {}
@@ -335,6 +351,13 @@ Namespace DevExpress.Xpf.Grid
             RaiseEvent(sender As Object, e As FilterEditorEventArgs)
             End RaiseEvent
         End Event
+
+        ''' <summary>
+        ''' Focuses the first row.
+        ''' </summary>
+        Public Sub MoveFirstRow()
+            FocusedRowHandle = 0
+        End Sub
 
         Public Property DataControl As DataControlBase
         Public ReadOnly Property Commands As New DataViewCommandsBase
