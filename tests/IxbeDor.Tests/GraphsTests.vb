@@ -40,12 +40,15 @@ Public Class GraphsRepositoryTests
         Return repository.GetDataCollectionPoints(computerId, 1, period).ToArray()
     End Function
 
+    ' The period goes in as an Integer: an attribute argument typed with a library enum makes Mono
+    ' read the library's assembly attributes (ThemeInfo, from PresentationFramework) while xunit
+    ' discovers the tests, and discovery then fails.
     <Theory>
-    <InlineData(IDataCollectionPoint.Period.Weekly, "2024-01-07=1.5 2024-01-14=2.5")>
-    <InlineData(IDataCollectionPoint.Period.Monthly, "2024-01-01=3 2024-02-01=4")>
-    <InlineData(IDataCollectionPoint.Period.Yearly, "2023-01-01=6 2024-01-01=8")>
-    Public Sub EachPeriodReadsItsOwnTableAndRowLayout(period As IDataCollectionPoint.Period, expected As String)
-        Dim points = Read(10, period).OrderBy(Function(p) p.EventDate)
+    <InlineData(CInt(IDataCollectionPoint.Period.Weekly), "2024-01-07=1.5 2024-01-14=2.5")>
+    <InlineData(CInt(IDataCollectionPoint.Period.Monthly), "2024-01-01=3 2024-02-01=4")>
+    <InlineData(CInt(IDataCollectionPoint.Period.Yearly), "2023-01-01=6 2024-01-01=8")>
+    Public Sub EachPeriodReadsItsOwnTableAndRowLayout(period As Integer, expected As String)
+        Dim points = Read(10, CType(period, IDataCollectionPoint.Period)).OrderBy(Function(p) p.EventDate)
         Assert.Equal(expected, String.Join(" ", points.Select(Function(p) $"{p.EventDate:yyyy-MM-dd}={p.Value:0.##}")))
     End Sub
 
