@@ -1,0 +1,2 @@
+Class Application
+End Class
