@@ -7,40 +7,16 @@ Imports System.Windows.Markup
 <Assembly: XmlnsDefinition("http://schemas.devexpress.com/winfx/2008/xaml/charts", "DevExpress.Xpf.Charts")>
 
 Namespace DevExpress.Xpf.Charts
+    ''' <summary>
+    ''' The data the series are drawn from, the hit test, and the cursor query.
+    ''' </summary>
     Public Class ChartControl
         Inherits Control
 
-        Public Property Diagram As Diagram
-    End Class
-
-    Public MustInherit Class Diagram
-        Inherits FrameworkElement
-    End Class
-
-    <ContentProperty("Series")>
-    Public Class SimpleDiagram2D
-        Inherits Diagram
-
-        Public ReadOnly Property Series As New List(Of Series)
-    End Class
-
-    Public MustInherit Class Series
-        Inherits FrameworkElement
-    End Class
-
-    Public Class PieSeries2D
-        Inherits Series
-    End Class
-End Namespace
-
-Namespace DevExpress.Xpf.Charts
-    ''' <summary>
-    ''' The data the series are drawn from, the hit test, and the cursor query: WPF's QueryCursor is
-    ''' handed on as QueryChartCursor, and a cursor the handler sets is used.
-    ''' </summary>
-    Partial Public Class ChartControl
         Public Shared ReadOnly DataSourceProperty As DependencyProperty =
             DependencyProperty.Register("DataSource", GetType(Object), GetType(ChartControl))
+
+        Public Property Diagram As Diagram
 
         Public Property DataSource As Object
             Get
@@ -59,64 +35,38 @@ Namespace DevExpress.Xpf.Charts
         Public Function CalcHitInfo(point As Point) As ChartHitInfo
             Return New ChartHitInfo()
         End Function
-
-        Protected Overrides Sub OnQueryCursor(e As Input.QueryCursorEventArgs)
-            MyBase.OnQueryCursor(e)
-            Dim args As New QueryChartCursorEventArgs(e.GetPosition(Me))
-            RaiseEvent QueryChartCursor(Me, args)
-            If args.Cursor IsNot Nothing Then
-                e.Cursor = args.Cursor
-                e.Handled = True
-            End If
-        End Sub
     End Class
 
-    ''' <summary>
-    ''' The names of the data source members that give each point's argument and value.
-    ''' </summary>
-    Partial Public Class Series
-        Public Property ArgumentDataMember As String
-        Public Property ValueDataMember As String
+    Public MustInherit Class Diagram
+        Inherits FrameworkElement
     End Class
 
-    Public Class ChartHitInfo
-        Public Property SeriesPoint As SeriesPoint
-    End Class
-
-    Public Class SeriesPoint
-        Public Property Argument As String
-        Public Property Value As Double
-    End Class
-
-    Public Class QueryChartCursorEventArgs
-        Inherits EventArgs
-
-        Public Sub New(position As Point)
-            Me.Position = position
-        End Sub
-
-        Public ReadOnly Property Position As Point
-        Public Property Cursor As Input.Cursor
-    End Class
-End Namespace
-
-Namespace DevExpress.Xpf.Charts
     <ContentProperty("Series")>
-    Partial Public Class XYDiagram2D
+    Public Class SimpleDiagram2D
         Inherits Diagram
 
         Public ReadOnly Property Series As New List(Of Series)
     End Class
 
-    Partial Public Class Series
+    <ContentProperty("Series")>
+    Public Class XYDiagram2D
+        Inherits Diagram
+
+        Public ReadOnly Property Series As New List(Of Series)
+    End Class
+
+    ''' <summary>
+    ''' The items a series draws its points from, and the names of their members that give each
+    ''' point's argument and value.
+    ''' </summary>
+    Public MustInherit Class Series
+        Inherits FrameworkElement
+
         Public Shared ReadOnly DataSourceProperty As DependencyProperty =
             DependencyProperty.Register("DataSource", GetType(Object), GetType(Series))
         Public Shared ReadOnly DisplayNameProperty As DependencyProperty =
             DependencyProperty.Register("DisplayName", GetType(String), GetType(Series))
 
-        ''' <summary>
-        ''' The items the series draws its points from.
-        ''' </summary>
         Public Property DataSource As Object
             Get
                 Return GetValue(DataSourceProperty)
@@ -134,9 +84,28 @@ Namespace DevExpress.Xpf.Charts
                 SetValue(DisplayNameProperty, value)
             End Set
         End Property
+
+        Public Property ArgumentDataMember As String
+        Public Property ValueDataMember As String
     End Class
 
-    Partial Public Class LineSeries2D
+    Public Class PieSeries2D
         Inherits Series
+    End Class
+
+    Public Class LineSeries2D
+        Inherits Series
+    End Class
+
+    Public Class ChartHitInfo
+        Public Property SeriesPoint As SeriesPoint
+    End Class
+
+    Public Class SeriesPoint
+        Public Property Argument As String
+    End Class
+
+    Public Class QueryChartCursorEventArgs
+        Inherits EventArgs
     End Class
 End Namespace

@@ -16,14 +16,12 @@ Namespace DevExpress.Mvvm.UI
         End Sub
 
         ''' <summary>
-        ''' The visual parents of element, nearest first, up to the root or up to and including
-        ''' stopNode.
+        ''' The visual parents of element, nearest first, up to the root.
         ''' </summary>
-        Public Shared Iterator Function GetVisualParents(element As DependencyObject, Optional stopNode As DependencyObject = Nothing) As IEnumerable(Of DependencyObject)
-            Dim parent = If(element Is Nothing, Nothing, VisualTreeHelper.GetParent(element))
+        Public Shared Iterator Function GetVisualParents(element As DependencyObject) As IEnumerable(Of DependencyObject)
+            Dim parent = VisualTreeHelper.GetParent(element)
             While parent IsNot Nothing
                 Yield parent
-                If parent Is stopNode Then Return
                 parent = VisualTreeHelper.GetParent(parent)
             End While
         End Function

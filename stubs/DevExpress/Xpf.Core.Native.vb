@@ -4,16 +4,9 @@ Imports DevExpress.Utils.Localization
 
 Namespace DevExpress.Xpf.Core.Native
     ''' <summary>
-    ''' The message box strings; a derived localizer replaces entries in PopulateStringTable.
+    ''' The message box strings; a derived localizer fills its entries in PopulateStringTable.
     ''' </summary>
     Partial Public Class DXMessageBoxLocalizer
         Inherits XtraLocalizer(Of DXMessageBoxStringId)
-
-        Protected Overrides Sub PopulateStringTable()
-            AddString(DXMessageBoxStringId.Ok, "OK")
-            AddString(DXMessageBoxStringId.Cancel, "Cancel")
-            AddString(DXMessageBoxStringId.Yes, "Yes")
-            AddString(DXMessageBoxStringId.No, "No")
-        End Sub
     End Class
 End Namespace

@@ -71,10 +71,6 @@ Namespace DevExpress.Xpf.Core
         Public Shared Sub SetThemeName(element As DependencyObject, value As String)
             element.SetValue(ThemeNameProperty, value)
         End Sub
-
-        Public Shared Function GetThemeName(element As DependencyObject) As String
-            Return CStr(element.GetValue(ThemeNameProperty))
-        End Function
     End Class
 
     ''' <summary>

@@ -204,8 +204,8 @@ Namespace Services.WindowService
             }
 
             If Not allowResize Then LContainer.ResizeMode = ResizeMode.NoResize
-            ' The Closed handler disposes registered items, the hosted view model and the view
-            ' when they implement IDisposable.
+            ' The Closed handler disposes registered items, the hosted view model and the window's
+            ' Content when they implement IDisposable.
             AddHandler LContainer.Closed, AddressOf Window_Closed_DisposeElements
 
             ' The view is disposed here only after the modal loop has ended and the window has
@@ -495,15 +495,15 @@ Namespace Services.WindowService
 
             ' Classic Cleanup Pattern  (override in viewmodel). The view model is the window's
             ' DataContext, or else that of the hosted view (the container's child or the content).
-            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, LWindow.Content)
-            Dim LDataContext = If(LWindow.DataContext, TryCast(LView, FrameworkElement)?.DataContext)
+            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, TryCast(LWindow.Content, FrameworkElement))
+            Dim LDataContext = If(LWindow.DataContext, LView?.DataContext)
             If LDataContext IsNot Nothing AndAlso TypeOf LDataContext Is IDisposable Then
                 DirectCast(LDataContext, IDisposable).Dispose()
             End If
 
             'If a window or view implements IDisposable, dispose
-            If LView IsNot Nothing AndAlso TypeOf LView Is IDisposable Then
-                DirectCast(LView, IDisposable).Dispose()
+            If LWindow.Content IsNot Nothing AndAlso TypeOf LWindow.Content Is IDisposable Then
+                DirectCast(LWindow.Content, IDisposable).Dispose()
             End If
 
         End Sub

@@ -66,9 +66,8 @@ Public Class MenuIconButton
         End If
 
         ' Items go through ContextMenuHelper.Sanitize. The menu is placed relative to this control
-        ' and moved down by Height, and takes the look of the "ContextMenu" resource.
+        ' and moved down by Height.
         Dim newMenu As New ContextMenu() With {
-            .Style = DirectCast(Resources("ContextMenu"), ContextMenu).Style,
             .ItemsSource = ContextMenuHelper.Sanitize(ViewModel.Children),
             .PlacementTarget = Me,
             .Placement = System.Windows.Controls.Primitives.PlacementMode.Relative,
@@ -148,7 +147,6 @@ Public Class MenuIconButton
             For Each child As IContextMenuItem In ViewModel.Children
                 SetParent(child)
             Next
-            ToggleVisibleState()
             If e.OldValue IsNot Nothing Then
                 RemoveHandler DirectCast(e.OldValue, IMenuIconButtonViewModel).Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
             End If
@@ -167,22 +165,6 @@ Public Class MenuIconButton
         For Each child As IContextMenuItem In ViewModel.Children
             SetParent(child)
         Next
-        ToggleVisibleState()
-    End Sub
-
-    ''' <summary>
-    ''' Without children the button is collapsed or disabled, as EmptyVisibilityState says; with
-    ''' children both are cleared, so styles and bindings apply again.
-    ''' </summary>
-    Private Sub ToggleVisibleState()
-        If ViewModel.Children IsNot Nothing AndAlso ViewModel.Children.Count > 0 Then
-            ClearValue(UIElement.IsEnabledProperty)
-            ClearValue(UIElement.VisibilityProperty)
-        ElseIf ViewModel.EmptyVisibilityState = IMenuIconButtonViewModel.VisibleState.Disabled Then
-            SetValue(UIElement.IsEnabledProperty, False)
-        Else
-            SetValue(UIElement.VisibilityProperty, Visibility.Collapsed)
-        End If
     End Sub
 
     Private Sub MenuIconButton_Loaded(sender As Object, e As EventArgs) Handles Me.Loaded

@@ -16,12 +16,8 @@ Namespace Controls.MonitorTile.Views
             viewModel.DataPointClickedCommand.Execute(hitInfo.SeriesPoint.Argument)
         End Sub
 
-        ''' <summary>
-        ''' Slices can be clicked, so they show the hand cursor.
-        ''' </summary>
         Private Sub chart_QueryChartCursor(sender As Object, e As DevExpress.Xpf.Charts.QueryChartCursorEventArgs)
-            Dim hitInfo As DevExpress.Xpf.Charts.ChartHitInfo = chart.CalcHitInfo(e.Position)
-            If hitInfo IsNot Nothing AndAlso hitInfo.SeriesPoint IsNot Nothing Then e.Cursor = Input.Cursors.Hand
+
         End Sub
 
         ''' <summary>
