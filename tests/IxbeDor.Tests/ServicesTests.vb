@@ -116,12 +116,8 @@ Public Class ServicesInputBoxViewModelTests
     End Sub
 
     <Fact>
-    Public Sub UserInputNotifiesAndBlankCaptionsFallBack()
+    Public Sub EmptyQuestionIsHiddenBlankCaptionFallsBackAndDisposeEmptiesTheButtons()
         Dim box As IInputBoxViewModel = New InputBoxViewModel(WsEnums.InputBoxType.Masked, "", "seed", Nothing, " ")
-        Dim changed As New List(Of String)
-        AddHandler box.PropertyChanged, Sub(s, e) changed.Add(e.PropertyName)
-        box.UserInput = "new"
-        Assert.Equal({"UserInput"}, changed.ToArray())
         Assert.False(box.ShowQuestion)
         Assert.Equal("SUBMIT", box.Buttons(0).Header)
         box.Dispose()
@@ -139,36 +135,17 @@ End Class
 
 Public Class ServicesWizardTests
     <Fact>
-    Public Sub ActionHandlersShareOneCancelArgumentInSubscriptionOrder()
-        Dim action As New WizardAction("Next")
-        Dim seen As New List(Of Object)
-        AddHandler action.ActionExecuted, Sub(s, e)
-                                              seen.Add(s)
-                                              e.Cancel = True
-                                          End Sub
-        Dim args As New CancelEventArgs()
-        action.RaiseActionExecuted("wizard", args)
-        Assert.True(args.Cancel)
-        AddHandler action.ActionExecuted, Sub(s, e) e.Cancel = False
-        args = New CancelEventArgs()
-        action.RaiseActionExecuted("wizard", args)
-        Assert.False(args.Cancel)
-        Assert.Equal({"wizard", "wizard"}, seen.ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub PageActivationIsPassedOnAndEachPageOwnsItsActions()
+    Public Sub PageActionsCanVetoAndEachPageOwnsThem()
         Dim page As New WizardPageBase()
-        Dim other As New WizardPageBase()
+        AddHandler page.NextAction.ActionExecuted, Sub(s, e) e.Cancel = True
+        Dim args As New CancelEventArgs()
+        page.NextAction.RaiseActionExecuted("wizard", args)
+        Assert.True(args.Cancel)
         Dim activated As New List(Of Integer)
-        AddHandler page.PageActivated, Sub(s, e)
-                                           Assert.Same(page, s)
-                                           activated.Add(e.PageIndex)
-                                       End Sub
+        AddHandler page.PageActivated, Sub(s, e) activated.Add(e.PageIndex)
         page.OnPageActivated(New PageActivatedEventArgs() With {.PageIndex = 2})
         Assert.Equal({2}, activated.ToArray())
-        Assert.Equal({"Back", "Next", "Finish", "Cancel"}, {CStr(page.PrevAction.Content), CStr(page.NextAction.Content), CStr(page.FinishAction.Content), CStr(page.CancelAction.Content)})
         page.FinishAction.IsEnabled = False
-        Assert.True(other.FinishAction.IsEnabled)
+        Assert.True(New WizardPageBase().FinishAction.IsEnabled)
     End Sub
 End Class

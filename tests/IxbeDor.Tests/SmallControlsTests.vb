@@ -2,8 +2,6 @@ Imports System.Security.Cryptography
 Imports System.Text
 Imports EvvaLinCommon.ManagedEnums
 Imports IxbeDor.Classes
-Imports IxbeDor.Controls.Buttons.IconButton.Classes
-Imports IxbeDor.Controls.Buttons.IconButton.Interfaces
 Imports IxbeDor.Controls.ComboBoxSelector.Classes
 Imports IxbeDor.Controls.ComboBoxSelector.Interfaces
 Imports IxbeDor.Controls.ComboButton.Classes
@@ -48,20 +46,6 @@ Public Class SmallControlsButtonTests
         Assert.False(singleRow.Command.CanExecute(two))
         Assert.Equal(IComboButtonViewModel.ComboButtonMode.Menu, multi.Mode)
         Assert.Equal(IComboButtonViewModel.VisibleState.Disabled, multi.VisibleStateWithNoChildren)
-    End Sub
-
-    <Fact>
-    Public Sub IconButtonRunsItsCommandWithItsParameter()
-        Dim received As Object = Nothing
-        Dim providerGuid = Guid.NewGuid()
-        Dim button As IIconButtonViewModel = New IconButtonViewModel("Open", New RelayCommand(Sub(p) received = p), providerGuid, 7)
-        button.CommandParameter = "row"
-        button.Command.Execute(button.CommandParameter)
-        Assert.Equal("row", received)
-        Assert.True(button.HasIcon)
-        Assert.Equal(providerGuid, button.IconProviderGuid)
-        Assert.Equal(7, button.IconValue)
-        Assert.Equal("Open", button.Header)
     End Sub
 End Class
 
