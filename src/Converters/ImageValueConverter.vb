@@ -9,7 +9,7 @@ Namespace Converters
         Implements IMultiValueConverter
 
         Public Function Convert(values() As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
-            If values Is Nothing OrElse values.Length < 2 OrElse TypeOf values(0) IsNot Guid OrElse TypeOf values(1) IsNot Integer Then
+            If TypeOf values(0) IsNot Guid OrElse TypeOf values(1) IsNot Integer Then
                 Return Nothing
             End If
             Dim icons = Services.IconService.IconService.Instance.Icons

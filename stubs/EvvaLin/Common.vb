@@ -1,6 +1,5 @@
 ' Replacement for the maker's EvvaLinCommon assembly, which is not served: the attribute, helpers
 ' and enums the library names, with the members it calls.
-Imports System.IO
 Imports System.Reflection
 Imports System.Security.Cryptography
 Imports System.Text

@@ -1,19 +1,11 @@
 ' Replacement for the maker's EvvaLin.Interfaces.Localization namespace, which is not served: the
 ' localization service the host hands in, its culture-change event, and the place it is handed in.
-Imports System.Globalization
-
 Namespace EvvaLin.Interfaces.Localization
     ''' <summary>
-    ''' The culture the host switched to.
+    ''' Raised with CultureChanged when the host switches culture.
     ''' </summary>
     Public Class CultureEventArgs
         Inherits EventArgs
-
-        Public Sub New(culture As CultureInfo)
-            Me.Culture = culture
-        End Sub
-
-        Public ReadOnly Property Culture As CultureInfo
     End Class
 
     ''' <summary>
