@@ -13,9 +13,7 @@ Namespace DevExpress.Xpf.LayoutControl
     Public Class TileLayoutControl
         Inherits WrapPanel
     End Class
-End Namespace
 
-Namespace DevExpress.Xpf.LayoutControl
     Public Class GroupBox
         Inherits HeaderedContentControl
     End Class
