@@ -13,15 +13,15 @@ Namespace DevExpress.Xpf.Charts
         Public Property Diagram As Diagram
     End Class
 
+    <ContentProperty("Series")>
     Public MustInherit Class Diagram
         Inherits FrameworkElement
-    End Class
-
-    <ContentProperty("Series")>
-    Public Class SimpleDiagram2D
-        Inherits Diagram
 
         Public ReadOnly Property Series As New List(Of Series)
+    End Class
+
+    Public Class SimpleDiagram2D
+        Inherits Diagram
     End Class
 
     Public MustInherit Class Series
@@ -101,30 +101,13 @@ Namespace DevExpress.Xpf.Charts
 End Namespace
 
 Namespace DevExpress.Xpf.Charts
-    <ContentProperty("Series")>
     Partial Public Class XYDiagram2D
         Inherits Diagram
-
-        Public ReadOnly Property Series As New List(Of Series)
     End Class
 
     Partial Public Class Series
-        Public Shared ReadOnly DataSourceProperty As DependencyProperty =
-            DependencyProperty.Register("DataSource", GetType(Object), GetType(Series))
         Public Shared ReadOnly DisplayNameProperty As DependencyProperty =
             DependencyProperty.Register("DisplayName", GetType(String), GetType(Series))
-
-        ''' <summary>
-        ''' The items the series draws its points from.
-        ''' </summary>
-        Public Property DataSource As Object
-            Get
-                Return GetValue(DataSourceProperty)
-            End Get
-            Set(value As Object)
-                SetValue(DataSourceProperty, value)
-            End Set
-        End Property
 
         Public Property DisplayName As String
             Get
