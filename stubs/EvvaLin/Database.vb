@@ -9,11 +9,10 @@ Namespace EvvaLin.Interfaces
     ''' Where and as whom to connect. The host hands these in.
     ''' </summary>
     Public Interface IEvvaLinConnectionSettings
-        ReadOnly Property Server As String
-        ReadOnly Property Port As Integer
-        ReadOnly Property Database As String
-        ReadOnly Property UserName As String
-        ReadOnly Property Password As String
+        ''' <summary>
+        ''' Server, port, database, user and password, in MySqlConnector's connection string form.
+        ''' </summary>
+        ReadOnly Property ConnectionString As String
     End Interface
 
     Public Interface IQueryParameter
@@ -72,14 +71,7 @@ Namespace EvvaLin.Interfaces
         Implements IEvvaLinConnectionFactory
 
         Public Function CreateConnection(settings As IEvvaLinConnectionSettings) As IEvvaLinConnection Implements IEvvaLinConnectionFactory.CreateConnection
-            Dim builder As New MySqlConnectionStringBuilder With {
-                .Server = settings.Server,
-                .Port = CUInt(settings.Port),
-                .Database = settings.Database,
-                .UserID = settings.UserName,
-                .Password = settings.Password
-            }
-            Return New EvvaLinConnection(New MySqlConnection(builder.ConnectionString))
+            Return New EvvaLinConnection(New MySqlConnection(settings.ConnectionString))
         End Function
     End Class
 
@@ -94,10 +86,10 @@ Namespace EvvaLin.Interfaces
 
         Public Function ExecuteQuery(query As ParameterizedQuery) As DataSet Implements IEvvaLinConnection.ExecuteQuery
             Try
-                If _connection.State <> ConnectionState.Open Then _connection.Open()
+                ' The adapter opens the connection for the query and closes it again.
                 Using command As New MySqlCommand(query.Query, _connection)
-                    For Each parameter In If(query.Parameters, New List(Of IQueryParameter))
-                        command.Parameters.AddWithValue(parameter.Name, If(parameter.Value, DBNull.Value))
+                    For Each parameter In query.Parameters
+                        command.Parameters.AddWithValue(parameter.Name, parameter.Value)
                     Next
                     Dim result As New DataSet
                     Using adapter As New MySqlDataAdapter(command)

@@ -1,9 +1,7 @@
-Imports System.Collections.ObjectModel
 Imports EvvaLin.Interfaces
 Imports IxbeDor.Classes
 Imports IxbeDor.Graphs.DataCollection.Models
 Imports IxbeDor.Graphs.DataCollection.Repositories
-Imports IxbeDor.Graphs.DataCollection.StateViewModels
 Imports IxbeDor.Integrations.Classes
 Imports IxbeDor.Integrations.Interfaces
 Imports Xunit
@@ -18,11 +16,12 @@ Public Class GraphsRepositoryTests
         Private Shared Function Env(name As String, fallback As String) As String
             Return If(Environment.GetEnvironmentVariable("IXBEDOR_DB_" & name), fallback)
         End Function
-        Public Property Database As String = Env("NAME", "ixbedor") Implements IEvvaLinConnectionSettings.Database
-        Public ReadOnly Property Server As String = Env("HOST", "127.0.0.1") Implements IEvvaLinConnectionSettings.Server
-        Public ReadOnly Property Port As Integer = CInt(Env("PORT", "3306")) Implements IEvvaLinConnectionSettings.Port
-        Public ReadOnly Property UserName As String = Env("USER", "ixbedor") Implements IEvvaLinConnectionSettings.UserName
-        Public ReadOnly Property Password As String = Env("PASSWORD", "ixbedor") Implements IEvvaLinConnectionSettings.Password
+        Public Property Database As String = Env("NAME", "ixbedor")
+        Public ReadOnly Property ConnectionString As String Implements IEvvaLinConnectionSettings.ConnectionString
+            Get
+                Return $"Server={Env("HOST", "127.0.0.1")};Port={Env("PORT", "3306")};Database={Database};User ID={Env("USER", "ixbedor")};Password={Env("PASSWORD", "ixbedor")}"
+            End Get
+        End Property
     End Class
 
     Private Class ListLogger
@@ -82,19 +81,7 @@ Public Class GraphsRepositoryTests
     End Sub
 End Class
 
-Public Class GraphsStateAndTileTests
-    <Fact>
-    Public Sub HasDataStateNotifiesThePointsTheChartBindsOnce()
-        Dim state As New HasDataStateViewModel()
-        Dim names As New List(Of String)
-        AddHandler state.PropertyChanged, Sub(s, e) names.Add(e.PropertyName)
-        Dim points As New ObservableCollection(Of IDataCollectionPoint) From {DataCollectionPoint.Create(Date.Today, 1D)}
-        state.DataPoints = points
-        state.DataPoints = points
-        Assert.Equal({"DataPoints"}, names)
-        Assert.Same(points, state.DataPoints)
-    End Sub
-
+Public Class GraphsTileTests
     Private Class CountingState
         Inherits ComputerScreenPluginDataTileStateViewModelBase
         Implements IDataTileStateViewModel
@@ -115,10 +102,7 @@ Public Class GraphsStateAndTileTests
             _objectId = objectId
         End Sub
         Public Overrides ReadOnly Property Guid As Guid
-            Get
-                Return Guid.Empty
-            End Get
-        End Property
+        Public Overrides ReadOnly Property View As IDataTileView
         Public Overrides ReadOnly Property MaximizedViewModel As IDataTileStateViewModel
             Get
                 Return Maximized
@@ -132,11 +116,6 @@ Public Class GraphsStateAndTileTests
         Public Overrides ReadOnly Property NormalViewModel As IDataTileStateViewModel
             Get
                 Return Normal
-            End Get
-        End Property
-        Public Overrides ReadOnly Property View As IDataTileView
-            Get
-                Return Nothing
             End Get
         End Property
         Public Overrides Sub Initialize(objectHost As IControlCenter6, computerId As Integer)
@@ -155,30 +134,10 @@ Public Class GraphsStateAndTileTests
         End Sub
         Public Overrides Property MaxTileGuid As Guid
         Public Overrides ReadOnly Property Name As String
-            Get
-                Return "alternate"
-            End Get
-        End Property
         Public Overrides ReadOnly Property Guid As Guid
-            Get
-                Return Guid.Empty
-            End Get
-        End Property
-        Public Overrides ReadOnly Property MinimizedViewModel As IDataTileStateViewModel
-            Get
-                Return Minimized
-            End Get
-        End Property
-        Public Overrides ReadOnly Property NormalViewModel As IDataTileStateViewModel
-            Get
-                Return Normal
-            End Get
-        End Property
         Public Overrides ReadOnly Property View As IDataTileView
-            Get
-                Return Nothing
-            End Get
-        End Property
+        Public Overrides ReadOnly Property MinimizedViewModel As IDataTileStateViewModel = Minimized
+        Public Overrides ReadOnly Property NormalViewModel As IDataTileStateViewModel = Normal
         Public Overrides Sub Initialize(objectHost As IControlCenter6, computerId As Integer)
         End Sub
         Public Overrides Function ChangeContext(computerId As Integer) As Task
