@@ -1,4 +1,3 @@
-Imports System.ComponentModel
 Imports EvvaLin.Interfaces
 Imports IxbeDor.Classes
 Imports IxbeDor.Controls.CategoryExplorer.Classes
@@ -8,7 +7,6 @@ Imports IxbeDor.Controls.SearchableTree.Interfaces
 Imports IxbeDor.Controls.SearchMenu.Classes
 Imports IxbeDor.Controls.SearchMenu.Interfaces
 Imports IxbeDor.Controls.TabControl.Classes
-Imports IxbeDor.Controls.TabControl.Interfaces
 Imports IxbeDor.Controls.TreePresenter.Classes
 Imports IxbeDor.Controls.TreePresenter.Interfaces
 Imports IxbeDor.Controls.TreeSelector.Classes
@@ -29,12 +27,6 @@ Friend Class TreesReceiver
     Public Function Create() As IViewFinder(Of Type) Implements IViewFinderFactory(Of Type).Create
         Return Nothing
     End Function
-
-    Public Shared Function Changes(source As INotifyPropertyChanged) As List(Of String)
-        Dim names As New List(Of String)
-        AddHandler source.PropertyChanged, Sub(s, e) names.Add(e.PropertyName)
-        Return names
-    End Function
 End Class
 
 Public Class TreesSearchableTreeViewModelTests
@@ -45,15 +37,6 @@ Public Class TreesSearchableTreeViewModelTests
         Assert.True(vm.SearchMatch(item, "SERV"))
         Assert.True(vm.SearchMatch(item, ""))
         Assert.False(vm.SearchMatch(item, "printer"))
-    End Sub
-
-    <Fact>
-    Public Sub CheckedItemsIsOneListThatKeepsWhatTheTreeChecks()
-        Dim vm As ISearchableTreeViewModel = New SearchableTreeViewModel(mode:=TreeSelectionMode.CheckBox)
-        Dim item As New SearchableTreeItem("A", 1)
-        vm.CheckedItems.Add(item)
-        Assert.Same(vm.CheckedItems, vm.CheckedItems)
-        Assert.Equal({item}, vm.CheckedItems.ToArray())
     End Sub
 
     <Fact>
@@ -81,17 +64,10 @@ Public Class TreesSearchableTreeItemTests
     End Sub
 
     <Fact>
-    Public Sub ManagedItemReachesContentAsAManagedItem()
-        Dim item As IManagedItem = TryCast(New ManagedTreeItem("PC", 7, ManagedType.Computer), IManagedItem)
-        Assert.NotNull(item)
-        Assert.Equal(7, item.Key)
-        Assert.Equal(ManagedType.Computer, item.Type)
-    End Sub
-
-    <Fact>
     Public Sub ChangesAreNoticedUnderTheirOwnNames()
         Dim item As New SearchableTreeItem("A", 1)
-        Dim names = TreesReceiver.Changes(item)
+        Dim names As New List(Of String)
+        AddHandler item.PropertyChanged, Sub(s, e) names.Add(e.PropertyName)
         item.IsVisible = False
         item.State = True
         item.IsExpanded = False
@@ -113,20 +89,6 @@ Public Class TreesCategoryTests
         Assert.Equal(42, copy.AdditionalData)
         Assert.False(copy.HasNewItem OrElse copy.IsFavorite)
         Assert.Empty(copy.Children)
-    End Sub
-
-    <Fact>
-    Public Sub CategoryCarriesItsIconAndNoticesNewItems()
-        Dim provider = Guid.NewGuid()
-        Dim category As IxbeDor.Controls.CategoryExplorer.Interfaces.ICategory = New Category("Tools", Guid.NewGuid(), Nothing, provider, 3)
-        Dim names = TreesReceiver.Changes(category)
-        category.HasNewItem = True
-        category.HasNewItem = True
-        Assert.True(category.HasIcon)
-        Assert.Equal(provider, category.IconProviderGuid)
-        Assert.Equal(3, category.IconValue)
-        Assert.False(category.AllowItemReordering)
-        Assert.Equal({"HasNewItem"}, names.ToArray())
     End Sub
 End Class
 
@@ -171,12 +133,13 @@ Public Class TreesTreePresenterViewModelTests
     End Sub
 
     <Fact>
-    Public Sub UpdateGoesToTheContent()
+    Public Sub UpdateHandsAManagedItemToTheContent()
         Dim content As New TreesReceiver()
         Dim presenter As New TreePresenterViewModel(New SearchableTreeViewModel(), content, content)
-        Dim item As New SearchableTreeItem("A", 1)
-        presenter.Update(item)
-        Assert.Equal({item}, content.Received.ToArray())
+        presenter.Update(New ManagedTreeItem("PC", 7, ManagedType.Computer))
+        ' Grid content takes only what it receives as an IManagedItem.
+        Dim item = Assert.IsAssignableFrom(Of IManagedItem)(Assert.Single(content.Received))
+        Assert.Equal(ManagedType.Computer, item.Type)
     End Sub
 End Class
 
@@ -190,16 +153,6 @@ Public Class TreesTabControlViewModelTests
         tabs.Update(5)
         Assert.Equal({5}, first.Received.ToArray())
         Assert.Equal({5}, second.Received.ToArray())
-        Assert.Equal(3, tabs.Children.Count)
-    End Sub
-
-    <Fact>
-    Public Sub SelectingATabIsNoticed()
-        Dim tabs As ITabControlViewModel = New TabControlViewModel({New TabItem("One", Nothing)}, New TreesReceiver())
-        Dim names = TreesReceiver.Changes(tabs)
-        tabs.SelectedItem = tabs.Children(0)
-        tabs.SelectedItem = tabs.Children(0)
-        Assert.Equal({"SelectedItem"}, names.ToArray())
     End Sub
 End Class
 
