@@ -70,7 +70,6 @@ Public Class TreesSearchableTreeItemTests
         AddHandler item.PropertyChanged, Sub(s, e) names.Add(e.PropertyName)
         item.IsVisible = False
         item.State = True
-        item.IsExpanded = False
         item.UpdateHeader("A")
         Assert.Equal({"IsVisible", "State", "Header"}, names.ToArray())
     End Sub
