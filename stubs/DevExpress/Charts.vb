@@ -37,44 +37,30 @@ Namespace DevExpress.Xpf.Charts
         End Function
     End Class
 
+    <ContentProperty("Series")>
     Public MustInherit Class Diagram
         Inherits FrameworkElement
+
+        Public ReadOnly Property Series As New List(Of Series)
     End Class
 
-    <ContentProperty("Series")>
     Public Class SimpleDiagram2D
         Inherits Diagram
-
-        Public ReadOnly Property Series As New List(Of Series)
     End Class
 
-    <ContentProperty("Series")>
     Public Class XYDiagram2D
         Inherits Diagram
-
-        Public ReadOnly Property Series As New List(Of Series)
     End Class
 
     ''' <summary>
-    ''' The items a series draws its points from, and the names of their members that give each
-    ''' point's argument and value.
+    ''' The names of the members of the chart's data items that give each point's argument and
+    ''' value.
     ''' </summary>
     Public MustInherit Class Series
         Inherits FrameworkElement
 
-        Public Shared ReadOnly DataSourceProperty As DependencyProperty =
-            DependencyProperty.Register("DataSource", GetType(Object), GetType(Series))
         Public Shared ReadOnly DisplayNameProperty As DependencyProperty =
             DependencyProperty.Register("DisplayName", GetType(String), GetType(Series))
-
-        Public Property DataSource As Object
-            Get
-                Return GetValue(DataSourceProperty)
-            End Get
-            Set(value As Object)
-                SetValue(DataSourceProperty, value)
-            End Set
-        End Property
 
         Public Property DisplayName As String
             Get
