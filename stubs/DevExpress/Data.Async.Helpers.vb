@@ -5,10 +5,6 @@ Namespace DevExpress.Data.Async.Helpers
     ''' A read-only view of a row loaded on another thread; OriginalRow is the row itself.
     ''' </summary>
     Partial Public Class ReadonlyThreadSafeProxyForObjectFromAnotherThread
-        Public Sub New(ByVal originalRow As Object)
-            Me.OriginalRow = originalRow
-        End Sub
-
         Public ReadOnly Property OriginalRow As Object
     End Class
 End Namespace

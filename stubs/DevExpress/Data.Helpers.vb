@@ -227,17 +227,9 @@ Namespace DevExpress.Data.Helpers
     Partial Public MustInherit Class ServerModeKeyedCacheExtendable
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal sortInfo As ServerModeOrderDescriptor(), ByVal groupCount As Integer, ByVal summary As ServerModeSummaryDescriptor(), ByVal totalSummary As ServerModeSummaryDescriptor())
             Me._KeysCriteria = keysCriteria
-            Me._SortInfo = sortInfo
-            Me._GroupCount = groupCount
-            Me._SummaryInfo = summary
-            Me._TotalSummaryInfo = totalSummary
         End Sub
 
         Public ReadOnly Property KeysCriteria As CriteriaOperator()
-        Public ReadOnly Property SortInfo As ServerModeOrderDescriptor()
-        Public ReadOnly Property GroupCount As Integer
-        Public ReadOnly Property SummaryInfo As ServerModeSummaryDescriptor()
-        Public ReadOnly Property TotalSummaryInfo As ServerModeSummaryDescriptor()
 
         ''' <summary>
         ''' The fullest criteria the rows are known to be fetched by.
@@ -283,14 +275,7 @@ Namespace DevExpress.Data.Helpers
     ''' </summary>
     Partial Public Class ServerModeGroupInfoData
         Public Sub New(ByVal groupValue As Object, ByVal dataRowCount As Integer, ByVal summary As Object())
-            Me.GroupValue = groupValue
-            Me.DataRowCount = dataRowCount
-            Me.Summary = summary
         End Sub
-
-        Public ReadOnly Property GroupValue As Object
-        Public ReadOnly Property DataRowCount As Integer
-        Public ReadOnly Property Summary As Object()
     End Class
 
     Public NotInheritable Class ServerModeCommonParameters

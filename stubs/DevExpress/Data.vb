@@ -1,5 +1,6 @@
 ' Stand-in for DevExpress.Data (the DevExpress data library), which is not served: the list-server
-' contract that grids bind to in server mode, and the descriptors handed through it, kept plain.
+' contract that grids bind to in server mode, the descriptors handed through it, the placeholder of
+' a row not loaded yet, sort order and column information, kept plain.
 Imports System.Collections
 Imports System.Threading
 Imports DevExpress.Data.Filtering
@@ -76,12 +77,6 @@ Namespace DevExpress.Data
 
     Partial Public Class ServerModeExceptionThrownEventArgs
         Inherits EventArgs
-
-        Public Sub New(ByVal exception As Exception)
-            Me.Exception = exception
-        End Sub
-
-        Public ReadOnly Property Exception As Exception
     End Class
 
     Partial Public Class ServerModeInconsistencyDetectedEventArgs
@@ -92,4 +87,12 @@ Namespace DevExpress.Data
         ''' </summary>
         Public Property Handled As Boolean
     End Class
+
+    Public Enum ColumnSortOrder
+        None
+    End Enum
+
+    Public Interface IDataColumnInfo
+        ReadOnly Property FieldName As String
+    End Interface
 End Namespace

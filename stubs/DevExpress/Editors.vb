@@ -53,12 +53,7 @@ Namespace DevExpress.Xpf.Editors
 
     Public Class TextHighlightingProperties
         Public Sub New(text As String, filterCondition As FilterCondition)
-            Me.Text = text
-            Me.FilterCondition = filterCondition
         End Sub
-
-        Public ReadOnly Property Text As String
-        Public ReadOnly Property FilterCondition As FilterCondition
     End Class
 End Namespace
 

@@ -32,7 +32,6 @@ Namespace DevExpress.Xpf.Grid
 
         Public Shared ReadOnly ItemsSourceProperty As DependencyProperty = DependencyProperty.Register("ItemsSource", GetType(Object), GetType(DataControlBase), New PropertyMetadata(Nothing, AddressOf OnItemsSourceChanged))
         Public Shared ReadOnly SelectedItemsProperty As DependencyProperty = DependencyProperty.Register("SelectedItems", GetType(IList), GetType(DataControlBase))
-        Public Shared ReadOnly SelectedItemProperty As DependencyProperty = DependencyProperty.Register("SelectedItem", GetType(Object), GetType(DataControlBase))
         Public Shared ReadOnly FilterCriteriaProperty As DependencyProperty = DependencyProperty.Register("FilterCriteria", GetType(CriteriaOperator), GetType(DataControlBase), New PropertyMetadata(Nothing, AddressOf OnFilterCriteriaChanged))
 
         Public Shared ReadOnly ItemsSourceChangedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("ItemsSourceChanged", RoutingStrategy.Direct, GetType(RoutedEventHandler), GetType(DataControlBase))
@@ -76,13 +75,6 @@ Namespace DevExpress.Xpf.Grid
         End Property
 
         Public Property SelectedItem As Object
-            Get
-                Return GetValue(SelectedItemProperty)
-            End Get
-            Set(value As Object)
-                SetValue(SelectedItemProperty, value)
-            End Set
-        End Property
 
         Public Property FilterCriteria As CriteriaOperator
             Get
@@ -297,12 +289,9 @@ Namespace DevExpress.Xpf.Grid
     End Class
 
     Public Class GridSortInfo
-        Public Property FieldName As String
-        Public Property SortOrder As ColumnSortOrder
     End Class
 
     Public Class GridSummaryItem
-        Public Property FieldName As String
     End Class
 
     ''' <summary>
@@ -336,8 +325,6 @@ Namespace DevExpress.Xpf.Grid
     Partial Public MustInherit Class DataViewBase
         Inherits Control
 
-        Public Shared ReadOnly ColumnHeaderTemplateProperty As DependencyProperty = DependencyProperty.Register("ColumnHeaderTemplate", GetType(DataTemplate), GetType(DataViewBase))
-        Public Shared ReadOnly FocusedRowHandleProperty As DependencyProperty = DependencyProperty.Register("FocusedRowHandle", GetType(Integer), GetType(DataViewBase), New PropertyMetadata(0))
         Public Shared ReadOnly SearchControlProperty As DependencyProperty = DependencyProperty.Register("SearchControl", GetType(GridSearchControl), GetType(DataViewBase))
         Public Shared ReadOnly FilterEditorCreatedEvent As RoutedEvent = EventManager.RegisterRoutedEvent("FilterEditorCreated", RoutingStrategy.Direct, GetType(FilterEditorEventHandler), GetType(DataViewBase))
 
@@ -370,22 +357,7 @@ Namespace DevExpress.Xpf.Grid
         Public Property IsLockUpdateColumnsLayout As Boolean
 
         Public Property ColumnHeaderTemplate As DataTemplate
-            Get
-                Return DirectCast(GetValue(ColumnHeaderTemplateProperty), DataTemplate)
-            End Get
-            Set(value As DataTemplate)
-                SetValue(ColumnHeaderTemplateProperty, value)
-            End Set
-        End Property
-
         Public Property FocusedRowHandle As Integer
-            Get
-                Return CInt(GetValue(FocusedRowHandleProperty))
-            End Get
-            Set(value As Integer)
-                SetValue(FocusedRowHandleProperty, value)
-            End Set
-        End Property
 
         Public Property SearchControl As GridSearchControl
             Get
@@ -461,10 +433,6 @@ Namespace DevExpress.Xpf.Grid
     Public Class RowDoubleClickEventArgs
         Inherits RoutedEventArgs
 
-        Public Sub New(changedButton As MouseButton)
-            Me.ChangedButton = changedButton
-        End Sub
-
         Public ReadOnly Property ChangedButton As MouseButton
     End Class
 
@@ -539,7 +507,6 @@ Namespace DevExpress.Xpf.Grid
 
         Public Shared ReadOnly ViewProperty As DependencyProperty = DependencyProperty.Register("View", GetType(DataViewBase), GetType(GridSearchControl))
         Public Shared ReadOnly SearchTextProperty As DependencyProperty = DependencyProperty.Register("SearchText", GetType(String), GetType(GridSearchControl), New PropertyMetadata(Nothing, AddressOf OnSearchTextChanged))
-        Public Shared ReadOnly FilterCriteriaProperty As DependencyProperty = DependencyProperty.Register("FilterCriteria", GetType(CriteriaOperator), GetType(GridSearchControl))
 
         Public Property View As DataViewBase
             Get
@@ -560,13 +527,6 @@ Namespace DevExpress.Xpf.Grid
         End Property
 
         Public Property FilterCriteria As CriteriaOperator
-            Get
-                Return DirectCast(GetValue(FilterCriteriaProperty), CriteriaOperator)
-            End Get
-            Set(value As CriteriaOperator)
-                SetValue(FilterCriteriaProperty, value)
-            End Set
-        End Property
 
         ''' <summary>
         ''' Applies the current search text again.
@@ -641,10 +601,6 @@ Namespace DevExpress.Xpf.Grid
             If value IsNot Nothing Then value.DataControlBase = TryCast(element, DataControlBase)
             element.SetValue(ColumnProviderProperty, value)
         End Sub
-
-        Public Shared Function GetColumnProvider(element As DependencyObject) As GridControlColumnProviderBase
-            Return DirectCast(element.GetValue(ColumnProviderProperty), GridControlColumnProviderBase)
-        End Function
 
         Public Property DataControlBase As DataControlBase
         Public Property FilterByColumnsMode As FilterByColumnsMode

@@ -1,7 +1,9 @@
 ' Stand-in for DevExpress WPF core (DevExpress.Xpf.Core), which is not served: the windows, message
-' box, theme setting and message box strings the library names, kept plain.
+' box, theme setting and message box strings the library names, and the grid's column chooser
+' state, filter panel base, filter list entry and drag-and-drop helper, kept plain.
 Imports System.Windows
 Imports System.Windows.Controls
+Imports DevExpress.Data.Filtering
 Imports DevExpress.Mvvm
 Imports DevExpress.Utils.Localization
 Imports DevExpress.Xpf.Core.Native
@@ -116,5 +118,74 @@ Namespace DevExpress.Xpf.Core
                     Return result.ToString()
             End Select
         End Function
+    End Class
+
+    Public Class DefaultColumnChooserState
+        Public Property Size As Size
+        Public Property Location As Point
+    End Class
+
+    ''' <summary>
+    ''' A filter with its display text. Two entries with the same filter and text are equal.
+    ''' </summary>
+    Public Class CriteriaOperatorInfo
+        Public Sub New(filterOperator As CriteriaOperator, filterText As String)
+            Me.FilterOperator = filterOperator
+            Me.FilterText = filterText
+        End Sub
+
+        Public ReadOnly Property FilterOperator As CriteriaOperator
+        Public ReadOnly Property FilterText As String
+
+        Public Overrides Function Equals(obj As Object) As Boolean
+            Dim other = TryCast(obj, CriteriaOperatorInfo)
+            Return other IsNot Nothing AndAlso Object.Equals(other.FilterOperator, FilterOperator) AndAlso other.FilterText = FilterText
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return If(FilterText, String.Empty).GetHashCode()
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return FilterText
+        End Function
+    End Class
+
+    Public Class FilterPanelControlBase
+        Inherits Control
+
+        Public Shared ReadOnly ActiveFilterInfoProperty As DependencyProperty = DependencyProperty.Register("ActiveFilterInfo", GetType(CriteriaOperatorInfo), GetType(FilterPanelControlBase))
+        Public Shared ReadOnly AllowMRUFilterListProperty As DependencyProperty = DependencyProperty.Register("AllowMRUFilterList", GetType(Boolean), GetType(FilterPanelControlBase), New PropertyMetadata(True))
+    End Class
+
+    Public Interface ISupportDragDrop
+    End Interface
+
+    Public Class IndependentMouseEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class IndependentMouseButtonEventArgs
+        Inherits IndependentMouseEventArgs
+    End Class
+
+    ''' <summary>
+    ''' Drags an element: IsDragging is True from StartDragging to EndDragging.
+    ''' </summary>
+    Public Class DragDropElementHelper
+        Public Sub New(supportDragDrop As ISupportDragDrop, Optional isRelativeMode As Boolean = True)
+            Me.SupportDragDrop = supportDragDrop
+        End Sub
+
+        Public ReadOnly Property SupportDragDrop As ISupportDragDrop
+        Public Property IsDragging As Boolean
+
+        Protected Overridable Sub StartDragging(offset As Point, e As IndependentMouseEventArgs)
+            IsDragging = True
+        End Sub
+
+        Protected Overridable Sub EndDragging(e As IndependentMouseButtonEventArgs)
+            IsDragging = False
+        End Sub
     End Class
 End Namespace
