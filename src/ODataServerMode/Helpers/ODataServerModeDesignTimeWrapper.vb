@@ -8,7 +8,12 @@ Namespace ODataServerMode.Helpers
     ''' whatever the grid applies, finds nothing and raises no events.
     ''' </summary>
     Public Class ODataServerModeDesignTimeWrapper
+        Inherits ObjectModel.ReadOnlyCollection(Of Object)
         Implements IListServer
+
+        Public Sub New()
+            MyBase.New(New List(Of Object)())
+        End Sub
 
         #Region "IListServer"
         Public Sub Apply(ByVal filterCriteria As CriteriaOperator, ByVal sortInfo As ICollection(Of ServerModeOrderDescriptor), ByVal groupCount As Integer, ByVal groupSummaryInfo As ICollection(Of ServerModeSummaryDescriptor), ByVal totalSummaryInfo As ICollection(Of ServerModeSummaryDescriptor)) Implements IListServer.Apply
@@ -56,82 +61,6 @@ Namespace ODataServerMode.Helpers
 
         Public Sub Refresh() Implements IListServer.Refresh
         End Sub
-        #End Region
-
-        #Region "IList"
-        Default Public Property Item(ByVal index As Integer) As Object Implements IList.Item
-            Get
-                Throw New ArgumentOutOfRangeException(NameOf(index))
-            End Get
-            Set(ByVal value As Object)
-                Throw New NotSupportedException()
-            End Set
-        End Property
-
-        Public ReadOnly Property Count As Integer Implements ICollection.Count
-            Get
-                Return 0
-            End Get
-        End Property
-
-        Public ReadOnly Property IsReadOnly As Boolean Implements IList.IsReadOnly
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public ReadOnly Property IsFixedSize As Boolean Implements IList.IsFixedSize
-            Get
-                Return True
-            End Get
-        End Property
-
-        Public ReadOnly Property IsSynchronized As Boolean Implements ICollection.IsSynchronized
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public ReadOnly Property SyncRoot As Object Implements ICollection.SyncRoot
-            Get
-                Return Me
-            End Get
-        End Property
-
-        Public Function Add(ByVal value As Object) As Integer Implements IList.Add
-            Throw New NotSupportedException()
-        End Function
-
-        Public Sub Insert(ByVal index As Integer, ByVal value As Object) Implements IList.Insert
-            Throw New NotSupportedException()
-        End Sub
-
-        Public Sub Remove(ByVal value As Object) Implements IList.Remove
-            Throw New NotSupportedException()
-        End Sub
-
-        Public Sub RemoveAt(ByVal index As Integer) Implements IList.RemoveAt
-            Throw New NotSupportedException()
-        End Sub
-
-        Public Sub Clear() Implements IList.Clear
-            Throw New NotSupportedException()
-        End Sub
-
-        Public Function Contains(ByVal value As Object) As Boolean Implements IList.Contains
-            Return False
-        End Function
-
-        Public Function IndexOf(ByVal value As Object) As Integer Implements IList.IndexOf
-            Return -1
-        End Function
-
-        Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New Object() {}.GetEnumerator()
-        End Function
         #End Region
     End Class
 End Namespace
