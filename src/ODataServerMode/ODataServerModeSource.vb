@@ -269,7 +269,6 @@ Namespace ODataServerMode
                 If value Is Nothing Then value = String.Empty
                 If Me.DefaultSorting = value Then Return
                 Me._defaultSorting = value
-                Me.ForceCatchUp()
             End Set
         End Property
 

@@ -15,6 +15,13 @@ Public Class ODataPerson
 End Class
 
 ''' <summary>
+''' Rows without a property the key can be guessed from.
+''' </summary>
+Public Class ODataThing
+    Public Property Code As String
+End Class
+
+''' <summary>
 ''' Rows and criteria shared by the OData tests.
 ''' </summary>
 Public MustInherit Class ODataTestBase
@@ -180,17 +187,25 @@ Public Class ODataServerModeSourceTests
         Assert.NotNull(src.Core)
         Assert.Throws(Of InvalidOperationException)(Sub() src.Query = Service())
         Assert.Throws(Of InvalidOperationException)(Sub() src.KeyExpression = "Name")
-    End Sub
-
-    <Fact>
-    Public Sub KeyAndDefaultSortingChangesReachTheList()
-        Dim src As New ODataServerModeSource() With {.Query = Service()}
-        Dim events = Resets(src)
         src.DefaultSorting = "Name"
         src.DefaultSorting = Nothing
         Assert.Equal("", src.DefaultSorting)
-        src.KeyExpression = "Name"
-        Assert.Equal({ListChangedType.Reset, ListChangedType.Reset, ListChangedType.Reset}, events.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AKeySetAfterTheListExistsMakesTheListAskTheServiceForRows()
+        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
+        Dim asked As String = Nothing
+        AddHandler context.BuildingRequest, Sub(s, e)
+                                                asked = e.RequestUri.ToString()
+                                                Throw New OperationCanceledException()
+                                            End Sub
+        Dim src As New ODataServerModeSource() With {.Query = context.CreateQuery(Of ODataThing)("Things")}
+        Dim list = src.GetList()
+        Assert.Equal(0, list.Count)
+        src.KeyExpression = "Code"
+        Assert.Throws(Of OperationCanceledException)(Function() list.Count)
+        Assert.Equal("http://localhost/odata/Things", asked)
     End Sub
 
     <Fact>
