@@ -116,14 +116,7 @@ Namespace DevExpress.Data.Filtering
             Return [And](left, right)
         End Operator
 
-        Public Shared Operator Or(ByVal left As CriteriaOperator, ByVal right As CriteriaOperator) As CriteriaOperator
-            Return [Or](left, right)
-        End Operator
 
-        Public Shared Operator Not(ByVal operand As CriteriaOperator) As CriteriaOperator
-            If operand Is Nothing Then Return Nothing
-            Return New UnaryOperator(UnaryOperatorType.Not, operand)
-        End Operator
     End Class
 
     Partial Public Class BinaryOperator

@@ -84,7 +84,7 @@ Public Class ODataLinqHelpersTests
     <Fact>
     Public Sub ADataServiceQueryGetsTheCriteriaAsItsODataRequest()
         Dim criteria = New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")) And
-            Compare(Prop("Age"), 30, BinaryOperatorType.GreaterOrEqual) And Not New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born"))
+            Compare(Prop("Age"), 30, BinaryOperatorType.GreaterOrEqual) And New UnaryOperator(UnaryOperatorType.Not, New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born")))
         Dim query = Service().Where(criteria).OrderBy({New ServerModeOrderDescriptor(Prop("Name"), True), New ServerModeOrderDescriptor(Prop("Id"), False)}).SkipData(5).TakeData(10)
         Assert.Equal("http://localhost/odata/People?$filter=contains(Name,'a') and Age ge 30 and not (Born eq null)&$orderby=Name desc,Id&$skip=5&$top=10", query.ToString())
     End Sub
