@@ -37,6 +37,19 @@ Public MustInherit Class ODataTestBase
         Return New DataServiceContext(New Uri("http://localhost/odata/")).CreateQuery(Of ODataPerson)("People")
     End Function
 
+    ''' <summary>
+    ''' A service context that notes the address of each request in asked, then stops the request
+    ''' before it is sent.
+    ''' </summary>
+    Protected Shared Function Stopping(asked As List(Of String)) As DataServiceContext
+        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
+        AddHandler context.BuildingRequest, Sub(s, e)
+                                                asked.Add(e.RequestUri.ToString())
+                                                Throw New OperationCanceledException()
+                                            End Sub
+        Return context
+    End Function
+
     Protected Shared Function Prop(name As String) As CriteriaOperator
         Return New OperandProperty(name)
     End Function
@@ -91,15 +104,10 @@ Public Class ODataLinqHelpersTests
 
     <Fact>
     Public Sub GroupsOfADataServiceQueryAreMadeFromTheRowsItsRequestReturns()
-        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
-        Dim asked As String = Nothing
-        AddHandler context.BuildingRequest, Sub(s, e)
-                                                asked = e.RequestUri.ToString()
-                                                Throw New OperationCanceledException()
-                                            End Sub
-        Dim groups = context.CreateQuery(Of ODataPerson)("People").Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)).GroupBy(Prop("Age"), False, 0, 0)
+        Dim asked As New List(Of String)
+        Dim groups = Stopping(asked).CreateQuery(Of ODataPerson)("People").Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)).GroupBy(Prop("Age"), False, 0, 0)
         Assert.Throws(Of OperationCanceledException)(Sub() groups.SelectSummary(GetType(ODataPerson), {}).ToList())
-        Assert.Equal("http://localhost/odata/People?$filter=Age gt 25", asked)
+        Assert.Equal({"http://localhost/odata/People?$filter=Age gt 25"}, asked)
     End Sub
 
     <Fact>
@@ -194,18 +202,13 @@ Public Class ODataServerModeSourceTests
 
     <Fact>
     Public Sub AKeySetAfterTheListExistsMakesTheListAskTheServiceForRows()
-        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
-        Dim asked As String = Nothing
-        AddHandler context.BuildingRequest, Sub(s, e)
-                                                asked = e.RequestUri.ToString()
-                                                Throw New OperationCanceledException()
-                                            End Sub
-        Dim src As New ODataServerModeSource() With {.Query = context.CreateQuery(Of ODataThing)("Things")}
+        Dim asked As New List(Of String)
+        Dim src As New ODataServerModeSource() With {.Query = Stopping(asked).CreateQuery(Of ODataThing)("Things")}
         Dim list = src.GetList()
         Assert.Equal(0, list.Count)
         src.KeyExpression = "Code"
         Assert.Throws(Of OperationCanceledException)(Function() list.Count)
-        Assert.Equal("http://localhost/odata/Things", asked)
+        Assert.Equal({"http://localhost/odata/Things"}, asked)
     End Sub
 
     <Fact>
