@@ -1,6 +1,5 @@
 ' Stand-in for the parts of DevExpress WPF bars (DevExpress.Xpf.Bars) that the grid menus name,
 ' which are not served: menu items and the action that removes a named item, kept plain.
-Imports System.Collections
 Imports System.Windows.Input
 
 Namespace DevExpress.Xpf.Bars

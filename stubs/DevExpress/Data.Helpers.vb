@@ -2,7 +2,6 @@
 ' server-mode core and cache bases the library derives from, with the members it overrides and
 ' reads, kept plain. The core serves its rows as one list of all filtered and sorted rows; it
 ' pages, groups and caches nothing.
-Imports System.Collections
 Imports System.ComponentModel
 Imports System.Threading
 Imports DevExpress.Data.Filtering

@@ -1,7 +1,6 @@
 ' Stand-in for DevExpress.Data (the DevExpress data library), which is not served: the list-server
 ' contract that grids bind to in server mode, the descriptors handed through it, the placeholder of
 ' a row not loaded yet, sort order and column information, kept plain.
-Imports System.Collections
 Imports System.Threading
 Imports DevExpress.Data.Filtering
 

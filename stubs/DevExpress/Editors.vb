@@ -1,7 +1,6 @@
 ' Stand-in for DevExpress WPF editors (DevExpress.Xpf.Editors and its Settings, Filtering, Helpers
 ' and Native namespaces), which are not served: the editor, edit settings and filter editor types the
 ' grid files name, kept plain.
-Imports System.Collections
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Documents

@@ -2,7 +2,6 @@
 ' served: the grid types and members the library names, kept plain. The grid keeps its items,
 ' columns, selection and filter as state and raises its events when they change; it draws, sorts
 ' and filters nothing itself.
-Imports System.Collections
 Imports System.Collections.ObjectModel
 Imports System.Collections.Specialized
 Imports System.ComponentModel
