@@ -12,7 +12,6 @@ Imports System.Windows.Markup
 Imports System.Windows.Media
 Imports DevExpress.Data
 Imports DevExpress.Data.Filtering
-Imports DevExpress.Data.Filtering.Helpers
 Imports DevExpress.Utils
 Imports DevExpress.Xpf.Bars
 Imports DevExpress.Xpf.Core
