@@ -2,7 +2,6 @@
 ' server-mode core and cache bases the library derives from, with the members it overrides and
 ' reads, kept plain. The core serves its rows as one list of all filtered and sorted rows; it
 ' pages, groups and caches nothing.
-Imports System.Collections
 Imports System.ComponentModel
 Imports System.Threading
 Imports DevExpress.Data.Filtering
@@ -227,17 +226,9 @@ Namespace DevExpress.Data.Helpers
     Partial Public MustInherit Class ServerModeKeyedCacheExtendable
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal sortInfo As ServerModeOrderDescriptor(), ByVal groupCount As Integer, ByVal summary As ServerModeSummaryDescriptor(), ByVal totalSummary As ServerModeSummaryDescriptor())
             Me._KeysCriteria = keysCriteria
-            Me._SortInfo = sortInfo
-            Me._GroupCount = groupCount
-            Me._SummaryInfo = summary
-            Me._TotalSummaryInfo = totalSummary
         End Sub
 
         Public ReadOnly Property KeysCriteria As CriteriaOperator()
-        Public ReadOnly Property SortInfo As ServerModeOrderDescriptor()
-        Public ReadOnly Property GroupCount As Integer
-        Public ReadOnly Property SummaryInfo As ServerModeSummaryDescriptor()
-        Public ReadOnly Property TotalSummaryInfo As ServerModeSummaryDescriptor()
 
         ''' <summary>
         ''' The fullest criteria the rows are known to be fetched by.
@@ -283,14 +274,7 @@ Namespace DevExpress.Data.Helpers
     ''' </summary>
     Partial Public Class ServerModeGroupInfoData
         Public Sub New(ByVal groupValue As Object, ByVal dataRowCount As Integer, ByVal summary As Object())
-            Me.GroupValue = groupValue
-            Me.DataRowCount = dataRowCount
-            Me.Summary = summary
         End Sub
-
-        Public ReadOnly Property GroupValue As Object
-        Public ReadOnly Property DataRowCount As Integer
-        Public ReadOnly Property Summary As Object()
     End Class
 
     Public NotInheritable Class ServerModeCommonParameters

@@ -1,7 +1,6 @@
 ' Stand-in for DevExpress WPF editors (DevExpress.Xpf.Editors and its Settings, Filtering, Helpers
 ' and Native namespaces), which are not served: the editor, edit settings and filter editor types the
 ' grid files name, kept plain.
-Imports System.Collections
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Documents
@@ -53,12 +52,7 @@ Namespace DevExpress.Xpf.Editors
 
     Public Class TextHighlightingProperties
         Public Sub New(text As String, filterCondition As FilterCondition)
-            Me.Text = text
-            Me.FilterCondition = filterCondition
         End Sub
-
-        Public ReadOnly Property Text As String
-        Public ReadOnly Property FilterCondition As FilterCondition
     End Class
 End Namespace
 

@@ -15,6 +15,13 @@ Public Class ODataPerson
 End Class
 
 ''' <summary>
+''' Rows without a property the key can be guessed from.
+''' </summary>
+Public Class ODataThing
+    Public Property Code As String
+End Class
+
+''' <summary>
 ''' Rows and criteria shared by the OData tests.
 ''' </summary>
 Public MustInherit Class ODataTestBase
@@ -28,6 +35,19 @@ Public MustInherit Class ODataTestBase
 
     Protected Shared Function Service() As DataServiceQuery
         Return New DataServiceContext(New Uri("http://localhost/odata/")).CreateQuery(Of ODataPerson)("People")
+    End Function
+
+    ''' <summary>
+    ''' A service context that notes the address of each request in asked, then stops the request
+    ''' before it is sent.
+    ''' </summary>
+    Protected Shared Function Stopping(asked As List(Of String)) As DataServiceContext
+        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
+        AddHandler context.BuildingRequest, Sub(s, e)
+                                                asked.Add(e.RequestUri.ToString())
+                                                Throw New OperationCanceledException()
+                                            End Sub
+        Return context
     End Function
 
     Protected Shared Function Prop(name As String) As CriteriaOperator
@@ -77,22 +97,17 @@ Public Class ODataLinqHelpersTests
     <Fact>
     Public Sub ADataServiceQueryGetsTheCriteriaAsItsODataRequest()
         Dim criteria = New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")) And
-            Compare(Prop("Age"), 30, BinaryOperatorType.GreaterOrEqual) And Not New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born"))
+            Compare(Prop("Age"), 30, BinaryOperatorType.GreaterOrEqual) And New UnaryOperator(UnaryOperatorType.Not, New UnaryOperator(UnaryOperatorType.IsNull, Prop("Born")))
         Dim query = Service().Where(criteria).OrderBy({New ServerModeOrderDescriptor(Prop("Name"), True), New ServerModeOrderDescriptor(Prop("Id"), False)}).SkipData(5).TakeData(10)
         Assert.Equal("http://localhost/odata/People?$filter=contains(Name,'a') and Age ge 30 and not (Born eq null)&$orderby=Name desc,Id&$skip=5&$top=10", query.ToString())
     End Sub
 
     <Fact>
     Public Sub GroupsOfADataServiceQueryAreMadeFromTheRowsItsRequestReturns()
-        Dim context As New DataServiceContext(New Uri("http://localhost/odata/"))
-        Dim asked As String = Nothing
-        AddHandler context.BuildingRequest, Sub(s, e)
-                                                asked = e.RequestUri.ToString()
-                                                Throw New OperationCanceledException()
-                                            End Sub
-        Dim groups = context.CreateQuery(Of ODataPerson)("People").Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)).GroupBy(Prop("Age"), False, 0, 0)
+        Dim asked As New List(Of String)
+        Dim groups = Stopping(asked).CreateQuery(Of ODataPerson)("People").Where(Compare(Prop("Age"), 25, BinaryOperatorType.Greater)).GroupBy(Prop("Age"), False, 0, 0)
         Assert.Throws(Of OperationCanceledException)(Sub() groups.SelectSummary(GetType(ODataPerson), {}).ToList())
-        Assert.Equal("http://localhost/odata/People?$filter=Age gt 25", asked)
+        Assert.Equal({"http://localhost/odata/People?$filter=Age gt 25"}, asked)
     End Sub
 
     <Fact>
@@ -180,17 +195,20 @@ Public Class ODataServerModeSourceTests
         Assert.NotNull(src.Core)
         Assert.Throws(Of InvalidOperationException)(Sub() src.Query = Service())
         Assert.Throws(Of InvalidOperationException)(Sub() src.KeyExpression = "Name")
-    End Sub
-
-    <Fact>
-    Public Sub KeyAndDefaultSortingChangesReachTheList()
-        Dim src As New ODataServerModeSource() With {.Query = Service()}
-        Dim events = Resets(src)
         src.DefaultSorting = "Name"
         src.DefaultSorting = Nothing
         Assert.Equal("", src.DefaultSorting)
-        src.KeyExpression = "Name"
-        Assert.Equal({ListChangedType.Reset, ListChangedType.Reset, ListChangedType.Reset}, events.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub AKeySetAfterTheListExistsMakesTheListAskTheServiceForRows()
+        Dim asked As New List(Of String)
+        Dim src As New ODataServerModeSource() With {.Query = Stopping(asked).CreateQuery(Of ODataThing)("Things")}
+        Dim list = src.GetList()
+        Assert.Equal(0, list.Count)
+        src.KeyExpression = "Code"
+        Assert.Throws(Of OperationCanceledException)(Function() list.Count)
+        Assert.Equal({"http://localhost/odata/Things"}, asked)
     End Sub
 
     <Fact>
