@@ -466,12 +466,18 @@ Namespace Services.WindowService
             Dim LWindow = DirectCast(sender, Window)
             ' Removed first so a later Loaded event does not lock in a different size.
             RemoveHandler LWindow.Loaded, AddressOf Window_Loaded_SetDimensions
-            ' The hosted view is the container's child, or else the window's content.
-            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, DirectCast(LWindow.Content, FrameworkElement))
+            Dim LView = HostedView(LWindow)
             If LView.MinHeight > 0 Then LWindow.MinHeight = LWindow.ActualHeight
             If LView.MinWidth > 0 Then LWindow.MinWidth = LWindow.ActualWidth
 
         End Sub
+        ''' <summary>
+        ''' The hosted view: the container's child, or else the window's content.
+        ''' </summary>
+        Private Shared Function HostedView(window As Window) As FrameworkElement
+            Return If(TryCast(window, BorderlessContainer)?.ChildControl, TryCast(window.Content, FrameworkElement))
+        End Function
+
         Private Shared Sub Window_Closed_DisposeElements(sender As Object, e As EventArgs)
 
             If sender Is Nothing OrElse Not TypeOf sender Is Window Then Return
@@ -495,8 +501,7 @@ Namespace Services.WindowService
 
             ' Classic Cleanup Pattern  (override in viewmodel). The view model is the window's
             ' DataContext, or else that of the hosted view (the container's child or the content).
-            Dim LView = If(TryCast(LWindow, BorderlessContainer)?.ChildControl, TryCast(LWindow.Content, FrameworkElement))
-            Dim LDataContext = If(LWindow.DataContext, LView?.DataContext)
+            Dim LDataContext = If(LWindow.DataContext, HostedView(LWindow)?.DataContext)
             If LDataContext IsNot Nothing AndAlso TypeOf LDataContext Is IDisposable Then
                 DirectCast(LDataContext, IDisposable).Dispose()
             End If
