@@ -108,15 +108,15 @@ Namespace ODataServerMode
         End Function
 
         ''' <summary>
-        ''' Any failure while building or running the query gives an empty array instead of an
-        ''' exception.
+        ''' Each value once, in the order first met. Any failure while building or running the
+        ''' query gives an empty array instead of an exception.
         ''' </summary>
         Protected Overrides Function GetUniqueValuesInternal(ByVal expression As CriteriaOperator, ByVal maxCount As Integer, ByVal filter As CriteriaOperator) As Object()
             Try
                 Dim queryCore = Me._Source.Where(Me.FixedCriteria And filter).SelectFieldValues(expression)
                 Dim resultList = New List(Of Object)()
                 For Each value As Object In queryCore
-                    resultList.Add(value)
+                    If Not resultList.Contains(value) Then resultList.Add(value)
                 Next value
 
                 Return resultList.ToArray()

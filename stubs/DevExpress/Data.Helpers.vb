@@ -1,7 +1,8 @@
 ' Stand-in for DevExpress.Data.Helpers (the DevExpress data library), which is not served: the
 ' server-mode core and cache bases the library derives from, with the members it overrides and
-' reads, kept plain. The core serves its rows as one list of all filtered and sorted rows; it
-' pages, groups and caches nothing.
+' reads, kept plain. After each Apply or Refresh the core has the derived class create a cache and
+' asks it for the count, for rows and keys a page at a time, for the total summary and for groups;
+' it keeps the pages it has read and nothing else.
 Imports System.ComponentModel
 Imports System.Threading
 Imports DevExpress.Data.Filtering
@@ -20,7 +21,14 @@ Namespace DevExpress.Data.Helpers
     Partial Public MustInherit Class ServerModeCore
         Implements IListServer, IListServerHints, IDXCloneable
 
-        Private _rows As IList
+        ''' <summary>
+        ''' How many rows one read of the cache takes.
+        ''' </summary>
+        Private Const PageSize As Integer = 100
+
+        Private _cache As ServerModeKeyedCacheExtendable
+        Private _count As Integer?
+        Private ReadOnly _pages As New Dictionary(Of Integer, (Keys As Object(), Rows As Object()))
 
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal extender As ServerModeCoreExtender)
             Me._KeysCriteria = keysCriteria
@@ -44,13 +52,44 @@ Namespace DevExpress.Data.Helpers
         Protected MustOverride Function EvaluateOnInstanceLogical(ByVal startRow As Object, ByVal filter As CriteriaOperator) As Boolean
         Protected MustOverride Function GetUniqueValuesInternal(ByVal expression As CriteriaOperator, ByVal maxCount As Integer, ByVal filter As CriteriaOperator) As Object()
         Public MustOverride Function GetAllFilteredAndSortedRows() As IList Implements IListServer.GetAllFilteredAndSortedRows
+        Friend MustOverride Function CreateCache() As ServerModeKeyedCacheExtendable
 
-        Private ReadOnly Property Rows As IList
+        ''' <summary>
+        ''' The cache of the state that the last Apply handed in, created when first asked for.
+        ''' </summary>
+        Private ReadOnly Property Cache As ServerModeKeyedCacheExtendable
             Get
-                If Me._rows Is Nothing Then Me._rows = Me.GetAllFilteredAndSortedRows()
-                Return Me._rows
+                If Me._cache Is Nothing Then Me._cache = Me.CreateCache()
+                Return Me._cache
             End Get
         End Property
+
+        ''' <summary>
+        ''' The keys and rows of the page that holds the row at index, read from the cache once.
+        ''' </summary>
+        Private Function PageOf(ByVal index As Integer) As (Keys As Object(), Rows As Object())
+            Dim page As (Keys As Object(), Rows As Object()) = Nothing
+            If Not Me._pages.TryGetValue(index \ PageSize, page) Then
+                Dim keys As IEnumerable = Nothing, rows As IEnumerable = Nothing
+                Me.Cache.FetchPage((index \ PageSize) * PageSize, PageSize, keys, rows)
+                page = (keys.Cast(Of Object)().ToArray(), rows.Cast(Of Object)().ToArray())
+                Me._pages(index \ PageSize) = page
+            End If
+            Return page
+        End Function
+
+        ''' <summary>
+        ''' The sort levels of DefaultSorting: property names separated by ";", each optionally
+        ''' followed by ASC or DESC.
+        ''' </summary>
+        Private Function DefaultSortInfo() As ServerModeOrderDescriptor()
+            If String.IsNullOrWhiteSpace(Me.DefaultSorting) Then Return New ServerModeOrderDescriptor() {}
+            Return Me.DefaultSorting.Split(";"c).Where(Function(part) Not String.IsNullOrWhiteSpace(part)).Select(
+                Function(part)
+                    Dim words = part.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                    Return New ServerModeOrderDescriptor(CriteriaOperator.Parse(words(0)), words.Length > 1 AndAlso words(1).Equals("DESC", StringComparison.OrdinalIgnoreCase))
+                End Function).ToArray()
+        End Function
 
         Public Function DXClone() As Object Implements IDXCloneable.DXClone
             Return Me.DXCloneCreate()
@@ -59,7 +98,7 @@ Namespace DevExpress.Data.Helpers
         #Region "IListServer"
         Public Sub Apply(ByVal filterCriteria As CriteriaOperator, ByVal sortInfo As ICollection(Of ServerModeOrderDescriptor), ByVal groupCount As Integer, ByVal groupSummaryInfo As ICollection(Of ServerModeSummaryDescriptor), ByVal totalSummaryInfo As ICollection(Of ServerModeSummaryDescriptor)) Implements IListServer.Apply
             Me._FilterClause = filterCriteria
-            Me._SortInfo = If(sortInfo Is Nothing, New ServerModeOrderDescriptor() {}, sortInfo.ToArray())
+            Me._SortInfo = If(sortInfo Is Nothing OrElse sortInfo.Count = 0, Me.DefaultSortInfo(), sortInfo.ToArray())
             Me._GroupCount = groupCount
             Me._SummaryInfo = If(groupSummaryInfo Is Nothing, New ServerModeSummaryDescriptor() {}, groupSummaryInfo.ToArray())
             Me._TotalSummaryInfo = If(totalSummaryInfo Is Nothing, New ServerModeSummaryDescriptor() {}, totalSummaryInfo.ToArray())
@@ -67,10 +106,12 @@ Namespace DevExpress.Data.Helpers
         End Sub
 
         ''' <summary>
-        ''' Drops the rows read so far; the next read asks for them again.
+        ''' Drops the cache, the count and the pages read so far; the next read asks for them again.
         ''' </summary>
         Public Overridable Sub Refresh() Implements IListServer.Refresh
-            Me._rows = Nothing
+            Me._cache = Nothing
+            Me._count = Nothing
+            Me._pages.Clear()
         End Sub
 
         Public Event ExceptionThrown As EventHandler(Of ServerModeExceptionThrownEventArgs) Implements IListServer.ExceptionThrown
@@ -85,27 +126,40 @@ Namespace DevExpress.Data.Helpers
 
         Public Function LocateByValue(ByVal expression As CriteriaOperator, ByVal value As Object, ByVal startIndex As Integer, ByVal searchUp As Boolean) As Integer Implements IListServer.LocateByValue
             Dim i = startIndex
-            Do While i >= 0 AndAlso i < Me.Rows.Count
-                If Object.Equals(Me.EvaluateOnInstance(Me.Rows(i), expression), value) Then Return i
+            Do While i >= 0 AndAlso i < Me.Count
+                If Object.Equals(Me.EvaluateOnInstance(Me(i), expression), value) Then Return i
                 i += If(searchUp, -1, 1)
             Loop
             Return -1
         End Function
 
+        ''' <summary>
+        ''' The groups at the top level (parentGroup Nothing) or within parentGroup, one level per
+        ''' grouped sort level; none when nothing is grouped.
+        ''' </summary>
         Public Function GetGroupInfo(ByVal parentGroup As ListSourceGroupInfo) As List(Of ListSourceGroupInfo) Implements IListServer.GetGroupInfo
-            Return New List(Of ListSourceGroupInfo)()
+            Dim level = If(parentGroup Is Nothing, 0, parentGroup.Level + 1)
+            If level >= Me.GroupCount Then Return New List(Of ListSourceGroupInfo)()
+            Dim where = parentGroup?.Where
+            Return Me.Cache.Children(where, level).Select(Function(g) New ListSourceGroupInfo() With {
+                .Level = level, .GroupValue = g.GroupValue, .ChildDataRowCount = g.DataRowCount, .Summary = g.Summary.ToList(),
+                .Where = where And New BinaryOperator(Me.SortInfo(level).SortExpression, New OperandValue(g.GroupValue), BinaryOperatorType.Equal)}).ToList()
         End Function
 
         Public Function GetRowIndexByKey(ByVal key As Object) As Integer Implements IListServer.GetRowIndexByKey
-            Return Me.LocateByValue(Me.KeysCriteria(0), key, 0, False)
+            For first = 0 To Me.Count - 1 Step PageSize
+                Dim at = Array.IndexOf(Me.PageOf(first).Keys, key)
+                If at >= 0 Then Return first + at
+            Next
+            Return -1
         End Function
 
         Public Function GetRowKey(ByVal index As Integer) As Object Implements IListServer.GetRowKey
-            Return Me.EvaluateOnInstance(Me.Rows(index), Me.KeysCriteria(0))
+            Return Me.PageOf(index).Keys(index Mod PageSize)
         End Function
 
         Public Function GetTotalSummary() As List(Of Object) Implements IListServer.GetTotalSummary
-            Return New List(Of Object)()
+            Return Me.Cache.TotalSummary().Summary.ToList()
         End Function
 
         ''' <summary>
@@ -131,7 +185,7 @@ Namespace DevExpress.Data.Helpers
         #Region "IList (read-only)"
         Default Public Property Item(ByVal index As Integer) As Object Implements IList.Item
             Get
-                Return Me.Rows(index)
+                Return Me.PageOf(index).Rows(index Mod PageSize)
             End Get
             Set(ByVal value As Object)
                 Throw New NotSupportedException()
@@ -140,7 +194,8 @@ Namespace DevExpress.Data.Helpers
 
         Public ReadOnly Property Count As Integer Implements ICollection.Count
             Get
-                Return Me.Rows.Count
+                If Not Me._count.HasValue Then Me._count = Me.Cache.Count()
+                Return Me._count.Value
             End Get
         End Property
 
@@ -169,19 +224,26 @@ Namespace DevExpress.Data.Helpers
         End Property
 
         Public Function Contains(ByVal value As Object) As Boolean Implements IList.Contains
-            Return Me.Rows.Contains(value)
+            Return Me.IndexOf(value) >= 0
         End Function
 
         Public Function IndexOf(ByVal value As Object) As Integer Implements IList.IndexOf
-            Return Me.Rows.IndexOf(value)
+            For i = 0 To Me.Count - 1
+                If Object.Equals(Me(i), value) Then Return i
+            Next
+            Return -1
         End Function
 
         Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
-            Me.Rows.CopyTo(array, index)
+            For i = 0 To Me.Count - 1
+                array.SetValue(Me(i), index + i)
+            Next
         End Sub
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Me.Rows.GetEnumerator()
+        Public Iterator Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            For i = 0 To Me.Count - 1
+                Yield Me(i)
+            Next
         End Function
 
         Public Function Add(ByVal value As Object) As Integer Implements IList.Add
@@ -217,6 +279,10 @@ Namespace DevExpress.Data.Helpers
         End Sub
 
         Protected MustOverride Function CreateCacheCoreExtendable() As ServerModeKeyedCacheExtendable
+
+        Friend NotOverridable Overrides Function CreateCache() As ServerModeKeyedCacheExtendable
+            Return Me.CreateCacheCoreExtendable()
+        End Function
     End Class
 
     ''' <summary>
@@ -226,9 +292,15 @@ Namespace DevExpress.Data.Helpers
     Partial Public MustInherit Class ServerModeKeyedCacheExtendable
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal sortInfo As ServerModeOrderDescriptor(), ByVal groupCount As Integer, ByVal summary As ServerModeSummaryDescriptor(), ByVal totalSummary As ServerModeSummaryDescriptor())
             Me._KeysCriteria = keysCriteria
+            Me._SortInfo = sortInfo
+            Me._SummaryInfo = summary
+            Me._TotalSummaryInfo = totalSummary
         End Sub
 
         Public ReadOnly Property KeysCriteria As CriteriaOperator()
+        Private ReadOnly Property SortInfo As ServerModeOrderDescriptor()
+        Private ReadOnly Property SummaryInfo As ServerModeSummaryDescriptor()
+        Private ReadOnly Property TotalSummaryInfo As ServerModeSummaryDescriptor()
 
         ''' <summary>
         ''' The fullest criteria the rows are known to be fetched by.
@@ -257,6 +329,29 @@ Namespace DevExpress.Data.Helpers
             Return CriteriaOperator.Or(keys.Select(Function(k) CType(New BinaryOperator(Me.KeysCriteria(0), New OperandValue(k), BinaryOperatorType.Equal), CriteriaOperator)).ToArray())
         End Function
 
+        ''' <summary>
+        ''' The rows within the filter, ordered by the sort levels, and their keys: take of them
+        ''' after skip.
+        ''' </summary>
+        Friend Sub FetchPage(ByVal skip As Integer, ByVal take As Integer, ByRef keys As IEnumerable, ByRef rows As IEnumerable)
+            Me.FetchKeysCore(Me.FetchPrepare(Nothing, Me.SortInfo), skip, take, keys, rows)
+        End Sub
+
+        Friend Function Count() As Integer
+            Return Me.GetCountInternal(Nothing)
+        End Function
+
+        Friend Function TotalSummary() As ServerModeGroupInfoData
+            Return Me.PrepareTopGroupInfoInternal(Me.TotalSummaryInfo)
+        End Function
+
+        ''' <summary>
+        ''' The groups of the rows within where, by the sort level at level.
+        ''' </summary>
+        Friend Function Children(ByVal where As CriteriaOperator, ByVal level As Integer) As ServerModeGroupInfoData()
+            Return Me.PrepareChildrenInternal(where, Me.SortInfo(level), Me.SummaryInfo)
+        End Function
+
         Protected MustOverride Sub FetchKeysCore(ByVal source As Object, ByVal skip As Integer, ByVal take As Integer, ByRef keys As IEnumerable, ByRef rows As IEnumerable)
         Protected MustOverride Function FetchPrepare(ByVal where As CriteriaOperator, ByVal order As ServerModeOrderDescriptor()) As Object
         Protected MustOverride Function FetchRowsByKeysCore(ByVal keys As Object()) As IEnumerable
@@ -274,7 +369,14 @@ Namespace DevExpress.Data.Helpers
     ''' </summary>
     Partial Public Class ServerModeGroupInfoData
         Public Sub New(ByVal groupValue As Object, ByVal dataRowCount As Integer, ByVal summary As Object())
+            Me.GroupValue = groupValue
+            Me.DataRowCount = dataRowCount
+            Me.Summary = summary
         End Sub
+
+        Public ReadOnly Property GroupValue As Object
+        Public ReadOnly Property DataRowCount As Integer
+        Public ReadOnly Property Summary As Object()
     End Class
 
     Public NotInheritable Class ServerModeCommonParameters

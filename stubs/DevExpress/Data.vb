@@ -65,7 +65,19 @@ Namespace DevExpress.Data
         Public ReadOnly Property SummaryType As [Aggregate]
     End Class
 
+    ''' <summary>
+    ''' One group of a list server: its level, value, row count and summary values.
+    ''' </summary>
     Partial Public Class ListSourceGroupInfo
+        Public Property Level As Integer
+        Public Property GroupValue As Object
+        Public Property ChildDataRowCount As Integer
+        Public Property Summary As List(Of Object)
+
+        ''' <summary>
+        ''' The rows of the group, for the list server that made it.
+        ''' </summary>
+        Friend Property Where As CriteriaOperator
     End Class
 
     ''' <summary>

@@ -106,20 +106,30 @@ Namespace DevExpress.Xpf.Grid
         End Property
 
         ''' <summary>
-        ''' Row handles are positions in the items source.
+        ''' The rows: the list of an IListSource, or the items of the items source; Nothing when
+        ''' there is neither.
+        ''' </summary>
+        Protected ReadOnly Property Rows As IList
+            Get
+                If TypeOf ItemsSource Is IListSource Then Return DirectCast(ItemsSource, IListSource).GetList()
+                Return If(TryCast(ItemsSource, IList), TryCast(ItemsSource, IEnumerable)?.Cast(Of Object)().ToList())
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Row handles are positions in the rows.
         ''' </summary>
         Public Function GetRow(rowHandle As Integer) As Object
-            Dim items = TryCast(ItemsSource, IEnumerable)
-            If items Is Nothing OrElse rowHandle < 0 Then Return Nothing
-            Return items.Cast(Of Object)().ElementAtOrDefault(rowHandle)
+            Dim rows = Me.Rows
+            If rows Is Nothing OrElse rowHandle < 0 OrElse rowHandle >= rows.Count Then Return Nothing
+            Return rows(rowHandle)
         End Function
 
         ''' <summary>
-        ''' Counts the items again.
+        ''' Counts the rows again.
         ''' </summary>
         Public Sub RefreshData()
-            Dim items = TryCast(ItemsSource, IEnumerable)
-            VisibleRowCount = If(items Is Nothing, 0, items.Cast(Of Object)().Count())
+            VisibleRowCount = If(Rows?.Count, 0)
         End Sub
 
         ''' <summary>
@@ -141,8 +151,16 @@ Namespace DevExpress.Xpf.Grid
             control.RaiseEvent(New RoutedEventArgs(ItemsSourceChangedEvent, control))
         End Sub
 
+        ''' <summary>
+        ''' A list server gets the filter through Apply, and the rows are counted again.
+        ''' </summary>
         Private Shared Sub OnFilterCriteriaChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
             Dim control = DirectCast(d, DataControlBase)
+            Dim server = TryCast(control.Rows, IListServer)
+            If server IsNot Nothing Then
+                server.Apply(control.FilterCriteria, Nothing, 0, Nothing, Nothing)
+                control.RefreshData()
+            End If
             control.RaiseEvent(New RoutedEventArgs(FilterChangedEvent, control))
         End Sub
     End Class
@@ -235,7 +253,7 @@ Namespace DevExpress.Xpf.Grid
         ''' The handle of the first row whose field holds the value, or Integer.MinValue (no row).
         ''' </summary>
         Public Function FindRowByValueAsync(fieldName As String, value As Object) As System.Threading.Tasks.Task(Of Integer)
-            Dim items = TryCast(ItemsSource, IEnumerable)
+            Dim items = Rows
             Dim handle = 0
             If items IsNot Nothing Then
                 For Each row In items
@@ -248,9 +266,8 @@ Namespace DevExpress.Xpf.Grid
         End Function
 
         Public Function GetSelectedRowHandles() As Integer()
-            Dim items = TryCast(ItemsSource, IEnumerable)
-            If items Is Nothing Then Return New Integer() {}
-            Dim rows = items.Cast(Of Object)().ToList()
+            Dim rows = Me.Rows
+            If rows Is Nothing Then Return New Integer() {}
             Return SelectedItems.Cast(Of Object)().Select(Function(item) rows.IndexOf(item)).Where(Function(handle) handle >= 0).ToArray()
         End Function
 

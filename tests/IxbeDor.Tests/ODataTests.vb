@@ -147,7 +147,23 @@ Public Class ODataServerModeCoreTests
         Dim core As New ODataServerModeCore(People(), "Id", Compare(Prop("Age"), 25, BinaryOperatorType.Greater), New ServerModeCoreExtender())
         core.Apply(New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")), {New ServerModeOrderDescriptor(Prop("Name"), True)}, 0, Nothing, Nothing)
         Assert.Equal({5, 3, 1}, Ids(core.GetAllFilteredAndSortedRows()))
-        Assert.Equal({30, 40}, core.GetUniqueColumnValues(Prop("Age"), 0, True).Cast(Of Integer)().Distinct().OrderBy(Function(v) v))
+        Assert.Equal({30, 40}, core.GetUniqueColumnValues(Prop("Age"), 0, True).Cast(Of Integer)())
+    End Sub
+
+    <Fact>
+    Public Sub CountRowsKeysGroupsAndTotalsComeFromTheCacheInTheDefaultSorting()
+        Dim core As New ODataServerModeCore(People(), "Id", Nothing, New ServerModeCoreExtender()) With {.DefaultSorting = "Age DESC; Name"}
+        core.Apply(Compare(Prop("Age"), 25, BinaryOperatorType.Greater), Nothing, 2, {New ServerModeSummaryDescriptor(Prop("Id"), [Aggregate].Sum)}, {New ServerModeSummaryDescriptor(Prop("Age"), [Aggregate].Max)})
+        Assert.Equal(4, core.Count)
+        Assert.Equal({2, 5, 1, 3}, Ids(core))
+        Assert.Equal(5, core.GetRowKey(1))
+        Assert.Equal(3, core.GetRowIndexByKey(3))
+        Assert.Equal(New Object() {40}, core.GetTotalSummary())
+        Dim groups = core.GetGroupInfo(Nothing)
+        Assert.Equal({"40:2:7", "30:2:4"}, groups.Select(Function(g) $"{g.GroupValue}:{g.ChildDataRowCount}:{g.Summary(0)}"))
+        Dim children = core.GetGroupInfo(groups(0))
+        Assert.Equal({"Bob:1:2", "Ella:1:5"}, children.Select(Function(g) $"{g.GroupValue}:{g.ChildDataRowCount}:{g.Summary(0)}"))
+        Assert.Empty(core.GetGroupInfo(children(0)))
     End Sub
 End Class
 
@@ -208,7 +224,18 @@ Public Class ODataServerModeSourceTests
         Assert.Equal(0, list.Count)
         src.KeyExpression = "Code"
         Assert.Throws(Of OperationCanceledException)(Function() list.Count)
-        Assert.Equal({"http://localhost/odata/Things"}, asked)
+        Assert.Equal({"http://localhost/odata/Things/$count"}, asked)
+    End Sub
+
+    <Fact>
+    Public Sub TheListAsksTheServiceForItsCountAndForThePageOfARow()
+        Dim asked As New List(Of String)
+        Dim src As New ODataServerModeSource() With {.Query = Stopping(asked).CreateQuery(Of ODataPerson)("People")}
+        Dim list = DirectCast(src.GetList(), IListServer)
+        list.Apply(Compare(Prop("Age"), 30, BinaryOperatorType.Greater), {New ServerModeOrderDescriptor(Prop("Name"), True)}, 0, Nothing, Nothing)
+        Assert.Throws(Of OperationCanceledException)(Function() list.Count)
+        Assert.Throws(Of OperationCanceledException)(Function() list(250))
+        Assert.Equal({"http://localhost/odata/People/$count?$filter=Age gt 30", "http://localhost/odata/People?$filter=Age gt 30&$orderby=Name desc&$skip=200&$top=100"}, asked)
     End Sub
 
     <Fact>
