@@ -42,8 +42,8 @@ Public Class ComputerGridViewModel
     Inherits GridControlViewModel(Of Computer)
 
     Public Sub New()
-        MyBase.New(Guid.NewGuid(), {New GridColumn With {.Name = "Name", .PropertyName = "Name", .Header = "Name"},
-                                    New GridColumn With {.Name = "OperatingSystem", .PropertyName = "OperatingSystem", .Header = "Operating system"}})
+        MyBase.New(Guid.NewGuid(), {New GridColumn With {.Name = "Name", .PropertyName = "Name", .Header = "Name", .IsDefault = True},
+                                    New GridColumn With {.Name = "OperatingSystem", .PropertyName = "OperatingSystem", .Header = "Operating system", .IsDefault = True}})
     End Sub
 
     Public Overrides Function GetItems() As Task(Of IEnumerable(Of Computer))

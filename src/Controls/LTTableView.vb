@@ -60,11 +60,14 @@ Namespace Controls
 
         ''' <summary>
         ''' CurrentCopyText starts empty so the copy command has a string to place before any cell
-        ''' has been clicked.
+        ''' has been clicked. The view runs its own row double-click and, on the right-button press
+        ''' that comes before the row menu opens, stores the clicked cell's text.
         ''' </summary>
         Public Sub New()
             ' Initialize our current copy text to String.Empty
             Me.CurrentCopyText = String.Empty
+            AddHandler Me.RowDoubleClick, AddressOf RowDoubleClickAction
+            Me.AddHandler(MouseRightButtonDownEvent, New MouseButtonEventHandler(AddressOf StoreFocusedRowCellDisplayTextAction), True)
 
             ' Removes the column chooser, grouping, sorting and best-fit entries from every column
             ' header menu of this view.

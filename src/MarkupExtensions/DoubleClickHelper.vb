@@ -5,13 +5,14 @@ Namespace MarkupExtensions
     Public Class DoubleClickHelper : Inherits UIElement
 
         ''' <summary>
-        ''' Plain storage with no change callback. Both properties default to Nothing.
+        ''' Both properties default to Nothing. Setting the command on an element makes a left
+        ''' double-click of that element run it with the parameter.
         ''' </summary>
         Public Shared ReadOnly DoubleClickCommandProperty As DependencyProperty =
             DependencyProperty.RegisterAttached("DoubleClickCommand",
                                                 GetType(ICommand),
                                                 GetType(DoubleClickHelper),
-                                                New PropertyMetadata(Nothing))
+                                                New PropertyMetadata(Nothing, AddressOf OnDoubleClickCommandChanged))
 
         Public Shared ReadOnly DoubleClickCommandParameterProperty As DependencyProperty =
             DependencyProperty.RegisterAttached("DoubleClickCommandParameter",
@@ -52,6 +53,17 @@ Namespace MarkupExtensions
             End If
 
             dp.SetValue(DoubleClickCommandParameterProperty, value)
+        End Sub
+
+        Private Shared Sub OnDoubleClickCommandChanged(ByVal dp As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
+            Dim element = TryCast(dp, UIElement)
+            If element Is Nothing Then Return
+            RemoveHandler element.PreviewMouseLeftButtonDown, AddressOf Element_PreviewMouseLeftButtonDown
+            If e.NewValue IsNot Nothing Then AddHandler element.PreviewMouseLeftButtonDown, AddressOf Element_PreviewMouseLeftButtonDown
+        End Sub
+
+        Private Shared Sub Element_PreviewMouseLeftButtonDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
+            If e.ClickCount = 2 Then GetDoubleClickCommand(sender).Execute(GetDoubleClickCommandParameterProperty(sender))
         End Sub
 
     End Class
