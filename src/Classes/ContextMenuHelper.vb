@@ -2,8 +2,9 @@ Imports IxbeDor.Interfaces
 
 Namespace Classes
 ''' <summary>
-''' Builds filtered copies of context-menu trees. Command items and submenus are cloned, while
-''' headers, separators and empty command-less items are returned as the same instances.
+''' Builds filtered copies of context-menu trees. Submenus are cloned, while runnable items,
+''' headers, separators and empty command-less items are returned as the same instances, so a
+''' selection made in the menu lands on the caller's item.
 ''' </summary>
 Public NotInheritable Class ContextMenuHelper
 
@@ -36,8 +37,8 @@ Public NotInheritable Class ContextMenuHelper
             Else
                 ' Item has no children (or collection is empty which is odd).
                 If ContextMenuHelper.MayExecute(item) Then
-                    ' Item may execute, add it to the return list.
-                    retItems.Add(ContextMenuHelper.Clone(item))
+                    ' Item may execute, add it itself to the return list.
+                    retItems.Add(item)
                 ElseIf TypeOf item Is IContextMenuHeader OrElse TypeOf item Is IContextMenuSeparator Then
                     ' This is the same instance, not a copy, so disposing the sanitized list also
                     ' disposes this item in the source menu.

@@ -90,6 +90,16 @@ Public Class ContextMenuHelperTests
     End Sub
 
     <Fact>
+    Public Sub ASelectionOnASanitizedLeafIsSeenOnTheHostsItemAtTheNextOpening()
+        Dim host = Menu("Mode", New ContextMenuItem("A", Allowed), New ContextMenuItem("B", Allowed))
+        Dim leaf = ContextMenuHelper.Sanitize({host}).Single().Children(1)
+        Assert.Equal(IContextMenuItem.SubItemSelectionMode.Single, leaf.Parent.SelectionMode)
+        leaf.IsSelected = True
+        Assert.True(host.Children(1).IsSelected)
+        Assert.True(ContextMenuHelper.Sanitize({host}).Single().Children(1).IsSelected)
+    End Sub
+
+    <Fact>
     Public Sub SanitizeTreatsAThrowingPermissionCheckAsForbidden()
         Dim throwing As New RelayCommand(Sub(p) Return, Nothing, Function(p) CBool(CObj(Nothing).ToString()), True)
         Dim logged As New List(Of String)

@@ -34,8 +34,10 @@ Partial Public Class PasswordBoxControl : Inherits UserControl
 
     Private Shared Sub OnPasswordChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim p = DirectCast(dp, PasswordBoxControl)
-            ' Only string values reach the inner box; a Nothing value leaves its content as it is.
-            If TypeOf e.NewValue Is String Then
+            ' Only string values that the inner box does not already hold reach it, so a value typed
+            ' there and coming back leaves the caret where it is; a Nothing value leaves its content
+            ' as it is.
+            If TypeOf e.NewValue Is String AndAlso p.PasswordBox.Password <> DirectCast(e.NewValue, String) Then
                 DirectCast(p, PasswordBoxControl).PasswordBox.Password = DirectCast(e.NewValue, String)
             End If
     End Sub
