@@ -403,7 +403,11 @@ Namespace Controls.CategoryExplorer
         End Sub
 
         Private Sub Grid_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs)
-            ' Any left click that reaches the root grid unhandled closes the popup.
+            ' Any left click that reaches the root grid unhandled closes the popup, but for the
+            ' release of a click on the category lists, where the press on a category already opened,
+            ' switched or closed it.
+            Dim list = HelperFunctions.TryFindParent(Of ListBox)(e.OriginalSource)
+            If list Is TopCategoriesList OrElse list Is BottomCategoriesList Then Return
             IsPopupOpen = False
         End Sub
 
