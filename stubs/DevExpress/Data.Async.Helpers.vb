@@ -4,7 +4,7 @@ Namespace DevExpress.Data.Async.Helpers
     ''' <summary>
     ''' A read-only view of a row loaded on another thread; OriginalRow is the row itself.
     ''' </summary>
-    Partial Public Class ReadonlyThreadSafeProxyForObjectFromAnotherThread
+    Public Class ReadonlyThreadSafeProxyForObjectFromAnotherThread
         Public ReadOnly Property OriginalRow As Object
     End Class
 End Namespace

@@ -76,7 +76,7 @@ Namespace DevExpress.Data.Filtering
         End Sub
     End Class
 
-    Partial Public MustInherit Class CriteriaOperator
+    Public MustInherit Class CriteriaOperator
         Public MustOverride Function Accept(Of T)(ByVal visitor As ICriteriaVisitor(Of T)) As T
 
         ''' <summary>
@@ -115,11 +115,9 @@ Namespace DevExpress.Data.Filtering
         Public Shared Operator And(ByVal left As CriteriaOperator, ByVal right As CriteriaOperator) As CriteriaOperator
             Return [And](left, right)
         End Operator
-
-
     End Class
 
-    Partial Public Class BinaryOperator
+    Public Class BinaryOperator
         Inherits CriteriaOperator
 
         Public Sub New(ByVal leftOperand As CriteriaOperator, ByVal rightOperand As CriteriaOperator, ByVal type As BinaryOperatorType)
@@ -137,7 +135,7 @@ Namespace DevExpress.Data.Filtering
         End Function
     End Class
 
-    Partial Public Class UnaryOperator
+    Public Class UnaryOperator
         Inherits CriteriaOperator
 
         Public Sub New(ByVal type As UnaryOperatorType, ByVal operand As CriteriaOperator)
@@ -153,7 +151,7 @@ Namespace DevExpress.Data.Filtering
         End Function
     End Class
 
-    Partial Public Class GroupOperator
+    Public Class GroupOperator
         Inherits CriteriaOperator
 
         Public Sub New(ByVal type As GroupOperatorType, ByVal ParamArray operands As CriteriaOperator())
@@ -173,7 +171,7 @@ Namespace DevExpress.Data.Filtering
         End Function
     End Class
 
-    Partial Public Class FunctionOperator
+    Public Class FunctionOperator
         Inherits CriteriaOperator
 
         Public Sub New(ByVal type As FunctionOperatorType, ByVal ParamArray operands As CriteriaOperator())
@@ -196,7 +194,7 @@ Namespace DevExpress.Data.Filtering
     ''' <summary>
     ''' A property of the row, by name; dots reach nested properties.
     ''' </summary>
-    Partial Public Class OperandProperty
+    Public Class OperandProperty
         Inherits CriteriaOperator
 
         Public Sub New(ByVal propertyName As String)
@@ -210,7 +208,7 @@ Namespace DevExpress.Data.Filtering
         End Function
     End Class
 
-    Partial Public Class OperandValue
+    Public Class OperandValue
         Inherits CriteriaOperator
 
         Public Sub New(ByVal value As Object)

@@ -15,10 +15,10 @@ Namespace DevExpress.Data.Helpers
     ''' <summary>
     ''' Settings shared by a server-mode core and its clones.
     ''' </summary>
-    Partial Public Class ServerModeCoreExtender
+    Public Class ServerModeCoreExtender
     End Class
 
-    Partial Public MustInherit Class ServerModeCore
+    Public MustInherit Class ServerModeCore
         Implements IListServer, IListServerHints, IDXCloneable
 
         ''' <summary>
@@ -271,7 +271,7 @@ Namespace DevExpress.Data.Helpers
     ''' <summary>
     ''' A core whose data work is done by a keyed cache that the derived class creates.
     ''' </summary>
-    Partial Public MustInherit Class ServerModeCoreExtendable
+    Public MustInherit Class ServerModeCoreExtendable
         Inherits ServerModeCore
 
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal extender As ServerModeCoreExtender)
@@ -289,7 +289,7 @@ Namespace DevExpress.Data.Helpers
     ''' The rows, keys, counts and groups of one filter, sorting and grouping, fetched through the
     ''' members a derived cache overrides.
     ''' </summary>
-    Partial Public MustInherit Class ServerModeKeyedCacheExtendable
+    Public MustInherit Class ServerModeKeyedCacheExtendable
         Protected Sub New(ByVal keysCriteria As CriteriaOperator(), ByVal sortInfo As ServerModeOrderDescriptor(), ByVal groupCount As Integer, ByVal summary As ServerModeSummaryDescriptor(), ByVal totalSummary As ServerModeSummaryDescriptor())
             Me._KeysCriteria = keysCriteria
             Me._SortInfo = sortInfo
@@ -367,7 +367,7 @@ Namespace DevExpress.Data.Helpers
     ''' <summary>
     ''' One group: its value, how many rows it holds, and its summary values.
     ''' </summary>
-    Partial Public Class ServerModeGroupInfoData
+    Public Class ServerModeGroupInfoData
         Public Sub New(ByVal groupValue As Object, ByVal dataRowCount As Integer, ByVal summary As Object())
             Me.GroupValue = groupValue
             Me.DataRowCount = dataRowCount

@@ -42,7 +42,7 @@ Namespace DevExpress.Data
     ''' <summary>
     ''' One sort level: the expression sorted by and its direction.
     ''' </summary>
-    Partial Public Class ServerModeOrderDescriptor
+    Public Class ServerModeOrderDescriptor
         Public Sub New(ByVal sortExpression As CriteriaOperator, ByVal isDesc As Boolean)
             Me.SortExpression = sortExpression
             Me.IsDesc = isDesc
@@ -55,7 +55,7 @@ Namespace DevExpress.Data
     ''' <summary>
     ''' One summary: the aggregate and the expression it aggregates.
     ''' </summary>
-    Partial Public Class ServerModeSummaryDescriptor
+    Public Class ServerModeSummaryDescriptor
         Public Sub New(ByVal summaryExpression As CriteriaOperator, ByVal summaryType As [Aggregate])
             Me.SummaryExpression = summaryExpression
             Me.SummaryType = summaryType
@@ -68,7 +68,7 @@ Namespace DevExpress.Data
     ''' <summary>
     ''' One group of a list server: its level, value, row count and summary values.
     ''' </summary>
-    Partial Public Class ListSourceGroupInfo
+    Public Class ListSourceGroupInfo
         Public Property Level As Integer
         Public Property GroupValue As Object
         Public Property ChildDataRowCount As Integer
@@ -83,14 +83,14 @@ Namespace DevExpress.Data
     ''' <summary>
     ''' Stands for a row that is still being loaded.
     ''' </summary>
-    Partial Public Class NotLoadedObject
+    Public Class NotLoadedObject
     End Class
 
-    Partial Public Class ServerModeExceptionThrownEventArgs
+    Public Class ServerModeExceptionThrownEventArgs
         Inherits EventArgs
     End Class
 
-    Partial Public Class ServerModeInconsistencyDetectedEventArgs
+    Public Class ServerModeInconsistencyDetectedEventArgs
         Inherits EventArgs
 
         ''' <summary>

@@ -92,10 +92,6 @@ Namespace DevExpress.Xpf.Editors.Filtering
     Public Class ShowValueEditorEventArgs
         Inherits EventArgs
 
-        Public Sub New(editor As FrameworkElement)
-            Me.Editor = editor
-        End Sub
-
         Public ReadOnly Property Editor As FrameworkElement
     End Class
 
@@ -142,11 +138,10 @@ Namespace DevExpress.Xpf.Editors.Helpers
         End Sub
 
         ''' <summary>
-        ''' True when both lists hold the same columns in the same order.
+        ''' The stand-in takes two column lists as equal only when they are the same list.
         ''' </summary>
         Public Shared Function IsColumnsListsEquals(list1 As IList, list2 As IList) As Boolean
-            If list1 Is Nothing OrElse list2 Is Nothing Then Return list1 Is list2
-            Return list1.Count = list2.Count AndAlso Enumerable.Range(0, list1.Count).All(Function(i) Object.Equals(list1(i), list2(i)))
+            Return list1 Is list2
         End Function
     End Class
 End Namespace

@@ -9,7 +9,6 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.Windows.Markup
-Imports System.Windows.Media
 Imports DevExpress.Data
 Imports DevExpress.Data.Filtering
 Imports DevExpress.Utils
@@ -133,16 +132,10 @@ Namespace DevExpress.Xpf.Grid
         End Sub
 
         ''' <summary>
-        ''' The view of the data control that holds the element, or Nothing.
+        ''' The element itself when it is a view, the view of a grid, or Nothing.
         ''' </summary>
         Public Shared Function GetActiveView(element As DependencyObject) As DataViewBase
-            Dim current = element
-            While current IsNot Nothing
-                If TypeOf current Is DataViewBase Then Return DirectCast(current, DataViewBase)
-                If TypeOf current Is GridControl Then Return DirectCast(current, GridControl).View
-                current = If(LogicalTreeHelper.GetParent(current), If(TypeOf current Is Visual, VisualTreeHelper.GetParent(current), Nothing))
-            End While
-            Return Nothing
+            Return If(TryCast(element, DataViewBase), TryCast(element, GridControl)?.View)
         End Function
 
         Private Shared Sub OnItemsSourceChanged(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
@@ -272,13 +265,10 @@ Namespace DevExpress.Xpf.Grid
         End Function
 
         ''' <summary>
-        ''' The text of the column's field on the focused row.
+        ''' The stand-in draws no cells, so there is no text to give.
         ''' </summary>
         Public Function GetFocusedRowCellDisplayText(column As ColumnBase) As String
-            Dim row = GetRow(If(View Is Nothing, 0, View.FocusedRowHandle))
-            If row Is Nothing OrElse column Is Nothing Then Return String.Empty
-            Dim prop = row.GetType().GetProperty(column.FieldName)
-            Return If(prop Is Nothing, String.Empty, Convert.ToString(prop.GetValue(row)))
+            Return String.Empty
         End Function
 
         Public Sub ClearSorting()
@@ -391,22 +381,23 @@ Namespace DevExpress.Xpf.Grid
             IsColumnChooserVisible = False
         End Sub
 
+        ''' <summary>
+        ''' The stand-in draws nothing, so it prints nothing.
+        ''' </summary>
         Public Sub ShowPrintPreviewDialog(owner As Window)
-            Throw New NotSupportedException("Printing is not part of the grid stand-in.")
-        End Sub
-
-        Public Sub ExportToXlsx(filePath As String)
-            Throw New NotSupportedException("Export is not part of the grid stand-in.")
         End Sub
 
         ''' <summary>
-        ''' A command parameter names a column as the column itself or by its field name.
+        ''' The stand-in draws nothing, so it exports nothing.
+        ''' </summary>
+        Public Sub ExportToXlsx(filePath As String)
+        End Sub
+
+        ''' <summary>
+        ''' The column a command parameter names, when it is one.
         ''' </summary>
         Protected Function GetColumnByCommandParameter(commandParameter As Object) As ColumnBase
-            If TypeOf commandParameter Is ColumnBase Then Return DirectCast(commandParameter, ColumnBase)
-            Dim grid = TryCast(DataControl, GridControl)
-            If grid Is Nothing OrElse Not TypeOf commandParameter Is String Then Return Nothing
-            Return grid.Columns.FirstOrDefault(Function(c) c.FieldName = DirectCast(commandParameter, String))
+            Return TryCast(commandParameter, ColumnBase)
         End Function
 
         Protected Overridable Sub OnDataChanged(rebuildVisibleColumns As Boolean)
@@ -613,7 +604,6 @@ Namespace DevExpress.Xpf.Grid
         Public Shared ReadOnly ColumnProviderProperty As DependencyProperty = DependencyProperty.RegisterAttached("ColumnProvider", GetType(GridControlColumnProviderBase), GetType(GridControlColumnProviderBase))
 
         Public Shared Sub SetColumnProvider(element As DependencyObject, value As GridControlColumnProviderBase)
-            If value IsNot Nothing Then value.DataControlBase = TryCast(element, DataControlBase)
             element.SetValue(ColumnProviderProperty, value)
         End Sub
 
@@ -625,15 +615,9 @@ Namespace DevExpress.Xpf.Grid
         Public ReadOnly Property Columns As IList = New List(Of ColumnBase)
 
         ''' <summary>
-        ''' Takes the grid's visible columns that allow search.
+        ''' The stand-in searches no columns.
         ''' </summary>
         Protected Sub UpdateColumnNameCollection()
-            Columns.Clear()
-            Dim grid = TryCast(DataControlBase, GridControl)
-            If TryCast(grid?.View, GridViewBase) Is Nothing Then Return
-            For Each column In DirectCast(grid.View, GridViewBase).VisibleColumns.Where(Function(c) c.AllowSearchPanel <> DefaultBoolean.False)
-                Columns.Add(column)
-            Next
         End Sub
     End Class
 End Namespace
@@ -648,7 +632,7 @@ Namespace DevExpress.Xpf.Grid.Native
     End Class
 
     ''' <summary>
-    ''' Row selection of a view; select-all selects every row of its data control.
+    ''' Row selection of a view; the stand-in's select-all selects nothing.
     ''' </summary>
     Public Class SelectionStrategyRow
         Public Sub New(view As DataViewBase)
@@ -664,11 +648,6 @@ Namespace DevExpress.Xpf.Grid.Native
         End Property
 
         Public Overridable Sub SelectAll()
-            Dim grid = TryCast(View?.DataControl, GridControl)
-            If grid Is Nothing Then Return
-            For handle = 0 To grid.VisibleRowCount - 1
-                grid.SelectItem(handle)
-            Next
         End Sub
     End Class
 End Namespace

@@ -122,7 +122,7 @@ Namespace DevExpress.Xpf.Core
     End Class
 
     ''' <summary>
-    ''' A filter with its display text. Two entries with the same filter and text are equal.
+    ''' A filter with its display text.
     ''' </summary>
     Public Class CriteriaOperatorInfo
         Public Sub New(filterOperator As CriteriaOperator, filterText As String)
@@ -132,19 +132,6 @@ Namespace DevExpress.Xpf.Core
 
         Public ReadOnly Property FilterOperator As CriteriaOperator
         Public ReadOnly Property FilterText As String
-
-        Public Overrides Function Equals(obj As Object) As Boolean
-            Dim other = TryCast(obj, CriteriaOperatorInfo)
-            Return other IsNot Nothing AndAlso Object.Equals(other.FilterOperator, FilterOperator) AndAlso other.FilterText = FilterText
-        End Function
-
-        Public Overrides Function GetHashCode() As Integer
-            Return If(FilterText, String.Empty).GetHashCode()
-        End Function
-
-        Public Overrides Function ToString() As String
-            Return FilterText
-        End Function
     End Class
 
     Public Class FilterPanelControlBase

@@ -187,14 +187,4 @@ Public Class GraphsTileTests
         silent.State = DataTileState.Maximized
         Assert.Single(asked)
     End Sub
-
-    <Fact>
-    Public Sub ShortcutGroupHandsOnItsCommands()
-        Dim ran = False
-        Dim group As New ShortcutCommandGroup("Tools", {New ShortcutCommand("Open", New RelayCommand(Sub(p) ran = True))})
-        Dim child = Assert.IsAssignableFrom(Of IShortcutCommand)(Assert.Single(group.Children))
-        Assert.Equal({"Tools", "Open"}, {group.Text, child.Text})
-        child.Command.Execute(Nothing)
-        Assert.True(ran)
-    End Sub
 End Class

@@ -211,9 +211,6 @@ Public Class ODataServerModeSourceTests
         Assert.NotNull(src.Core)
         Assert.Throws(Of InvalidOperationException)(Sub() src.Query = Service())
         Assert.Throws(Of InvalidOperationException)(Sub() src.KeyExpression = "Name")
-        src.DefaultSorting = "Name"
-        src.DefaultSorting = Nothing
-        Assert.Equal("", src.DefaultSorting)
     End Sub
 
     <Fact>

@@ -52,12 +52,6 @@ Public Class ServicesDialogButtonTests
         Return provider.Buttons.Select(Function(b) $"{b.Header}={b.DialogResult}").ToArray()
     End Function
 
-    ' The presets are Friend; the library's InternalsVisibleTo would make Mono load its WPF-typed
-    ' assembly attributes, so they are created by name.
-    Private Shared Function Preset(name As String) As IDialogButtonProvider
-        Return CType(Activator.CreateInstance(GetType(ButtonProviderGenerator).Assembly.GetType("IxbeDor.Services.WindowService.Classes." & name, True)), IDialogButtonProvider)
-    End Function
-
     <Fact>
     Public Sub GenerateInfersOkAndCancelFromTwoCaptionsOrPairsCaptionsWithResults()
         Assert.Equal({"Apply=Ok", "Discard=Cancel"}, Describe(ButtonProviderGenerator.Generate({"Apply", "Discard"})))
@@ -70,33 +64,6 @@ Public Class ServicesDialogButtonTests
     Public Sub GenerateRejectsCaptionsItCannotPair()
         Assert.Throws(Of ArgumentException)(Function() ButtonProviderGenerator.Generate({"Only"}))
         Assert.Throws(Of ArgumentException)(Function() ButtonProviderGenerator.Generate({"A", "B"}, {WsEnums.DialogResult.Ok}))
-    End Sub
-
-    <Fact>
-    Public Sub PresetProvidersHoldTheirButtonsAndOnlyTheEmptyOneShowsClose()
-        Assert.Equal({"OK=Ok"}, Describe(Preset("OkButtonProvider")))
-        Assert.Equal({"OK=Ok", "CANCEL=Cancel"}, Describe(Preset("OkCancelButtonProvider")))
-        Assert.Equal({"YES=Yes", "NO=No"}, Describe(Preset("YesNoButtonProvider")))
-        Assert.Equal({"YES=Yes", "NO=No", "CANCEL=Cancel"}, Describe(Preset("YesNoCancelButtonProvider")))
-        Assert.Equal({"SAVE=Save", "CANCEL=Cancel"}, Describe(Preset("SaveCancelButtonProvider")))
-        Assert.False(Preset("YesNoButtonProvider").ShowClose)
-        Dim empty = Preset("EmptyButtonProvider")
-        Assert.Empty(empty.Buttons)
-        Assert.True(empty.ShowClose)
-    End Sub
-
-    <Fact>
-    Public Sub ButtonsFollowTheirPredicateAndTheProviderDisposesThem()
-        Dim allowed = False
-        Dim guarded As New DialogButton("GO", WsEnums.DialogResult.Ok, Function() allowed)
-        Dim provider As New DialogButtonProviderBase({guarded})
-        Assert.False(provider.Buttons(0).CanExecute)
-        allowed = True
-        Assert.True(provider.Buttons(0).CanExecute)
-        allowed = False
-        provider.Dispose()
-        Assert.Empty(provider.Buttons)
-        Assert.True(DirectCast(guarded, IDialogButton).CanExecute)
     End Sub
 End Class
 

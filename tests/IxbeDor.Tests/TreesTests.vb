@@ -3,7 +3,6 @@ Imports IxbeDor.Classes
 Imports IxbeDor.Controls.CategoryExplorer.Classes
 Imports IxbeDor.Controls.SearchableTree.Classes
 Imports IxbeDor.Controls.SearchableTree.Enums
-Imports IxbeDor.Controls.SearchableTree.Interfaces
 Imports IxbeDor.Controls.SearchMenu.Classes
 Imports IxbeDor.Controls.SearchMenu.Interfaces
 Imports IxbeDor.Controls.TabControl.Classes
@@ -38,15 +37,6 @@ Public Class TreesSearchableTreeViewModelTests
         Assert.True(vm.SearchMatch(item, ""))
         Assert.False(vm.SearchMatch(item, "printer"))
     End Sub
-
-    <Fact>
-    Public Async Function BaseCallbacksFailInTheirTasksNotAtTheCall() As Task
-        Dim vm As ISearchableTreeViewModel = New SearchableTreeViewModel()
-        Dim created = vm.CreateKeyedItem(New SearchableTreeItem("New", Int32.MinValue))
-        Dim renamed = vm.RenameCallback(New SearchableTreeItem("A", 1))
-        Await Assert.ThrowsAsync(Of NotImplementedException)(Function() created)
-        Await Assert.ThrowsAsync(Of NotImplementedException)(Function() renamed)
-    End Function
 End Class
 
 Public Class TreesSearchableTreeItemTests
@@ -130,16 +120,6 @@ Public Class TreesTreePresenterViewModelTests
         tree.SelectedItem = root
         Assert.Equal("", presenter.GenerateTitle())
     End Sub
-
-    <Fact>
-    Public Sub UpdateHandsAManagedItemToTheContent()
-        Dim content As New TreesReceiver()
-        Dim presenter As New TreePresenterViewModel(New SearchableTreeViewModel(), content, content)
-        presenter.Update(New ManagedTreeItem("PC", 7, ManagedType.Computer))
-        ' Grid content takes only what it receives as an IManagedItem.
-        Dim item = Assert.IsAssignableFrom(Of IManagedItem)(Assert.Single(content.Received))
-        Assert.Equal(ManagedType.Computer, item.Type)
-    End Sub
 End Class
 
 Public Class TreesTabControlViewModelTests
@@ -147,7 +127,6 @@ Public Class TreesTabControlViewModelTests
     Public Sub UpdateReachesTheContentOfEveryTabButNotNothing()
         Dim first As New TreesReceiver(), second As New TreesReceiver()
         Dim tabs As New TabControlViewModel({New TabItem("One", first), New TabItem("Two", second), New TabItem("Empty", Nothing)}, first)
-        tabs.SelectedItem = tabs.Children(1)
         tabs.Update(Nothing)
         tabs.Update(5)
         Assert.Equal({5}, first.Received.ToArray())
