@@ -68,12 +68,13 @@ Namespace DevExpress.Data.Helpers
         ''' The keys and rows of the page that holds the row at index, read from the cache once.
         ''' </summary>
         Private Function PageOf(ByVal index As Integer) As (Keys As Object(), Rows As Object())
+            Dim number = index \ PageSize
             Dim page As (Keys As Object(), Rows As Object()) = Nothing
-            If Not Me._pages.TryGetValue(index \ PageSize, page) Then
+            If Not Me._pages.TryGetValue(number, page) Then
                 Dim keys As IEnumerable = Nothing, rows As IEnumerable = Nothing
-                Me.Cache.FetchPage((index \ PageSize) * PageSize, PageSize, keys, rows)
+                Me.Cache.FetchPage(number * PageSize, PageSize, keys, rows)
                 page = (keys.Cast(Of Object)().ToArray(), rows.Cast(Of Object)().ToArray())
-                Me._pages(index \ PageSize) = page
+                Me._pages(number) = page
             End If
             Return page
         End Function
