@@ -49,7 +49,7 @@ Namespace Classes
             Set(value As Object)
                 SetProperty(_currentValue, value, "CurrentValue")
                 'Im piggybacking asssuming Im copying the database value.
-                If (_currentValue.ToString <> Me.Value.ToString) Then
+                If (Convert.ToString(_currentValue) <> Convert.ToString(Me.Value)) Then
                     Me.IsDirty = True
                 End If
                 ' The combo view reads CurrentComboText, so it has to be told to re-read it after
@@ -66,8 +66,8 @@ Namespace Classes
                 ' If the current value is not a key, a default pair with Nothing key and value is
                 ' returned. Items must be non-null for combo fields.
                 Dim item = New KeyValuePair(Of String, String)
-                If Items.ContainsKey(_currentValue.ToString()) Then
-                    item = Items.FirstOrDefault(Function(i) (i.Key = _currentValue.ToString()))
+                If Items.ContainsKey(Convert.ToString(_currentValue)) Then
+                    item = Items.FirstOrDefault(Function(i) (i.Key = Convert.ToString(_currentValue)))
                 End If
 
                 Return item

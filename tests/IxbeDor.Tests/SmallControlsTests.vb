@@ -112,6 +112,16 @@ Public Class SmallControlsExtraFieldTests
     End Sub
 
     <Fact>
+    Public Sub AFieldWithNoValueCanBeBuiltAndEdited()
+        Dim field = TextField(Nothing)
+        Assert.False(field.IsDirty)
+        field.CurrentValue = "new"
+        Assert.True(field.IsDirty)
+        field.CurrentValue = Nothing
+        Assert.Null(field.CurrentValue)
+    End Sub
+
+    <Fact>
     Public Sub SaveStoresTheEditedValue()
         Dim field = TextField("old")
         field.CurrentValue = "new"
