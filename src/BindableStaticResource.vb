@@ -22,7 +22,7 @@ Public Class BindableStaticResource
     End Sub
 
     ''' <summary>
-    ''' The attached property exists only so a throwaway DependencyObject can host the binding and
+    ''' The attached property exists only so a throwaway element can host the binding and
     ''' hand back its value.
     ''' </summary>
     Private Shared ReadOnly DummyProperty As DependencyProperty = DependencyProperty.RegisterAttached("Dummy", GetType(Object), GetType(DependencyObject), New UIPropertyMetadata(Nothing))
@@ -32,11 +32,13 @@ Public Class BindableStaticResource
     ''' looked up.
     ''' </summary>
     Public Overrides Function ProvideValue(ByVal serviceProvider As System.IServiceProvider) As Object
-        ' The target must be a FrameworkElement, because DirectCast throws for any other target
-        ' type.
-        Dim targetObject As FrameworkElement = DirectCast(DirectCast(serviceProvider.GetService(GetType(IProvideValueTarget)), IProvideValueTarget).TargetObject, FrameworkElement)
-        Binding.Source = targetObject.DataContext
-        Dim dummyObject As New DependencyObject()
+        ' Inside a template the target is a placeholder, not an element: returning the extension
+        ' itself makes WPF call again for each element the template builds.
+        Dim targetObject As FrameworkElement = TryCast(DirectCast(serviceProvider.GetService(GetType(IProvideValueTarget)), IProvideValueTarget).TargetObject, FrameworkElement)
+        If targetObject Is Nothing Then Return Me
+        ' The binding itself is left unchanged (it may name its own source or be in use already);
+        ' a binding without a source reads the target's DataContext through the throwaway element.
+        Dim dummyObject As New FrameworkElement() With {.DataContext = targetObject.DataContext}
         BindingOperations.SetBinding(dummyObject, DummyProperty, Me.Binding)
         Me.ResourceKey = dummyObject.GetValue(DummyProperty)
         Return MyBase.ProvideValue(serviceProvider)
