@@ -174,9 +174,9 @@ Namespace Localization
             End If
             ' convert to Value
             If Me.Converter IsNot Nothing Then
-                ' The Converter receives the target property type and the current culture, with no
-                ' parameter.
-                value = Me.Converter.Convert(value, Me.targetProperty.PropertyType, Nothing, CultureInfo.CurrentCulture)
+                ' The Converter receives the target property type (Object when the target is not a
+                ' dependency property) and the current culture, with no parameter.
+                value = Me.Converter.Convert(value, If(Me.targetProperty?.PropertyType, GetType(Object)), Nothing, CultureInfo.CurrentCulture)
             End If
 
             ' String is not IFormattable, so format only affects values that the type converter or
