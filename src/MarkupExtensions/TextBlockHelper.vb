@@ -27,9 +27,11 @@ Public Class TextBlockHelper
 				ComputeAutoToolTip(text)
 				' Recomputed on every size change so the tooltip follows the current width.
 				AddHandler text.SizeChanged, AddressOf TextBlock_SizeChanged
+				AddHandler text.Loaded, AddressOf TextBlock_Loaded
 				AddHandler text.Unloaded, AddressOf TextBlock_Unloaded
 			Else
 				RemoveHandler text.SizeChanged, AddressOf TextBlock_SizeChanged
+				RemoveHandler text.Loaded, AddressOf TextBlock_Loaded
 				RemoveHandler text.Unloaded, AddressOf TextBlock_Unloaded
 			End If
 		End If
@@ -39,8 +41,16 @@ Public Class TextBlockHelper
 		ComputeAutoToolTip(DirectCast(sender, TextBlock))
 	End Sub
 
+	Private Shared Sub TextBlock_Loaded(sender As Object, e As EventArgs)
+		' A reload attaches again what unloading dropped; removing first keeps one subscription.
+		RemoveHandler DirectCast(sender, TextBlock).SizeChanged, AddressOf TextBlock_SizeChanged
+		AddHandler DirectCast(sender, TextBlock).SizeChanged, AddressOf TextBlock_SizeChanged
+		RemoveHandler DirectCast(sender, TextBlock).Unloaded, AddressOf TextBlock_Unloaded
+		AddHandler DirectCast(sender, TextBlock).Unloaded, AddressOf TextBlock_Unloaded
+	End Sub
+
 	Private Shared Sub TextBlock_Unloaded(sender As Object, e As EventArgs)
-		' Unloading drops both handlers. The property value stays set.
+		' Unloading drops both handlers; the load handler stays. The property value stays set.
 		RemoveHandler DirectCast(sender, TextBlock).Unloaded, AddressOf TextBlock_Unloaded
 		RemoveHandler DirectCast(sender, TextBlock).SizeChanged, AddressOf TextBlock_SizeChanged
 	End Sub

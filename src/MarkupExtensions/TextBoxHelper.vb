@@ -24,8 +24,15 @@ Public Class TextBoxHelper
 #End Region
 
 	Private Shared Sub OnAllowedChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
-		AddHandler DirectCast(dp, TextBox).PreviewTextInput, AddressOf PreviewTextInputHandler
-		AddHandler DirectCast(dp, TextBox).Unloaded, AddressOf UnloadedHandler
+		' Removing before adding keeps a single subscription; a pattern cleared to Nothing leaves none.
+		RemoveHandler DirectCast(dp, TextBox).PreviewTextInput, AddressOf PreviewTextInputHandler
+		RemoveHandler DirectCast(dp, TextBox).Loaded, AddressOf LoadedHandler
+		RemoveHandler DirectCast(dp, TextBox).Unloaded, AddressOf UnloadedHandler
+		If e.NewValue IsNot Nothing Then
+			AddHandler DirectCast(dp, TextBox).PreviewTextInput, AddressOf PreviewTextInputHandler
+			AddHandler DirectCast(dp, TextBox).Loaded, AddressOf LoadedHandler
+			AddHandler DirectCast(dp, TextBox).Unloaded, AddressOf UnloadedHandler
+		End If
 	End Sub
 
 	''' <summary>
@@ -38,6 +45,16 @@ Public Class TextBoxHelper
 		If (Not Regex.IsMatch(e.Text, allowedRegex)) Then
 			e.Handled = True
 		End If
+	End Sub
+
+	''' <summary>
+	''' Stays attached while a pattern is set, so a reload attaches again what unloading dropped.
+	''' </summary>
+	Private Shared Sub LoadedHandler(sender As Object, e As EventArgs)
+		RemoveHandler DirectCast(sender, TextBox).PreviewTextInput, AddressOf PreviewTextInputHandler
+		AddHandler DirectCast(sender, TextBox).PreviewTextInput, AddressOf PreviewTextInputHandler
+		RemoveHandler DirectCast(sender, TextBox).Unloaded, AddressOf UnloadedHandler
+		AddHandler DirectCast(sender, TextBox).Unloaded, AddressOf UnloadedHandler
 	End Sub
 
 	Private Shared Sub UnloadedHandler(sender As Object, e As EventArgs)

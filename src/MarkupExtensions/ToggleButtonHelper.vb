@@ -94,6 +94,12 @@ Public Class ToggleButtonHelper
 		Dim tb = DirectCast(sender, ToggleButton)
 		Dim content As Object = Nothing
 
+		' A reload attaches again the state handlers that unloading dropped, for each state that
+		' has content.
+		CheckedContentChanged(tb, New DependencyPropertyChangedEventArgs(CheckedContentProperty, Nothing, tb.GetValue(CheckedContentProperty)))
+		UncheckedContentChanged(tb, New DependencyPropertyChangedEventArgs(UncheckedContentProperty, Nothing, tb.GetValue(UncheckedContentProperty)))
+		IndeterminateContentChanged(tb, New DependencyPropertyChangedEventArgs(IndeterminateContentProperty, Nothing, tb.GetValue(IndeterminateContentProperty)))
+
 		' IsChecked without a value is the indeterminate state.
 		If Not tb.IsChecked.HasValue Then
 			content = tb.GetValue(IndeterminateContentProperty)
@@ -116,8 +122,8 @@ Public Class ToggleButtonHelper
 
 	Private Shared Sub UnloadedHandler(sender As Object, e As EventArgs)
 		Dim tb = DirectCast(sender, ToggleButton)
-		' Unloading drops the handlers for every state. The attached values remain on the button.
-		RemoveHandler tb.Loaded, AddressOf LoadedHandler
+		' Unloading drops the handlers for every state; the load handler stays so the next load
+		' attaches them again. The attached values remain on the button.
 		RemoveHandler tb.Unloaded, AddressOf UnloadedHandler
 		RemoveHandler tb.Checked, AddressOf CheckedHandler
 		RemoveHandler tb.Unchecked, AddressOf UncheckedHandler

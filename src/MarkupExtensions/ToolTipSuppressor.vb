@@ -44,8 +44,8 @@ Public Class ToolTipSuppressor
     End Sub
 
     Private Shared Sub ControlUnloadedHandler(sender As Object, e As EventArgs)
-        ' Both handlers are removed on unload.
-        RemoveHandler DirectCast(sender, Control).Loaded, AddressOf ControlLoadedHandler
+        ' Only the unload handler is removed; the load handler stays so the check runs again on
+        ' the next load.
         RemoveHandler DirectCast(sender, Control).Unloaded, AddressOf ControlUnloadedHandler
     End Sub
 End Class
