@@ -29,7 +29,7 @@ Public Class IconExtension
 
 	Public Sub New(guid As String, key As Object)
 		Dim icnGuid As System.Guid = LTIconProvider.LTIconGuid
-		System.Guid.TryParse(guid, icnGuid)
+		If Not System.Guid.TryParse(guid, icnGuid) Then icnGuid = LTIconProvider.LTIconGuid
 		Me.Guid = icnGuid
 		Me.Key = GetKey(key)
 	End Sub

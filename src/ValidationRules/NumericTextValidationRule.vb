@@ -23,7 +23,7 @@ Namespace ValidationRules
                     ' AllowNegative is set. Plus signs, spaces, separators and decimals fail, and
                     ' so does a lone minus. Culture is ignored. Null, non-string or empty input
                     ' counts as valid when AllowEmpty is set.
-                    result = New ValidationResult((AllowEmpty AndAlso empty_check) OrElse (Regex.IsMatch(str_value, If(AllowNegative, "^\-?[0-9]+$", "^[0-9]+$"))), Message)
+                    result = New ValidationResult((AllowEmpty AndAlso empty_check) OrElse (Regex.IsMatch(If(str_value, ""), If(AllowNegative, "^\-?[0-9]+\z", "^[0-9]+\z"))), Message)
 
                 Case NumericMode.FloatingPoint
                     Throw New NotImplementedException()
