@@ -79,6 +79,17 @@ Public Class TreesCategoryTests
         Assert.False(copy.HasNewItem OrElse copy.IsFavorite)
         Assert.Empty(copy.Children)
     End Sub
+
+    <Fact>
+    Public Sub CloneThroughICloneableKeepsTheKind()
+        Dim iconGuid = Guid.NewGuid()
+        Dim category As ICloneable = New Category("Cat", Guid.NewGuid(), Nothing, iconGuid, 7, "tip", True)
+        Dim copy = Assert.IsType(Of Category)(category.Clone())
+        Assert.Equal(iconGuid, copy.IconProviderGuid)
+        Assert.Equal(7, copy.IconValue)
+        Assert.True(copy.AllowItemReordering)
+        Assert.IsType(Of CategoryItem)(DirectCast(New CategoryItem("Item", Guid.NewGuid(), Nothing), ICloneable).Clone())
+    End Sub
 End Class
 
 Public Class TreesSearchableFamilyTests

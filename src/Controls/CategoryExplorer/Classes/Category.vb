@@ -46,5 +46,14 @@ Public Class Category
         _iconValue = iconValue
         _allowItemReordering = allowItemReordering
     End Sub
+
+    ''' <summary>
+    ''' Copies what the base Clone copies, plus the icon and the reordering flag.
+    ''' </summary>
+    Public Overrides Function Clone() As Object
+        Return New Category(Header, Guid, Command, IconProviderGuid, IconValue, ToolTip, AllowItemReordering) With {
+            .AdditionalData = AdditionalData
+        }
+    End Function
 End Class
 End Namespace

@@ -21,11 +21,10 @@ Public Class CategoryItem
     End Sub
 
     ''' <summary>
-    ''' Hides the base Clone rather than overriding it. A call through ICloneable or a
-    ''' CategoryExplorerObject reference runs the base version and returns a CategoryExplorerObject.
-    ''' IsFavorite is not copied.
+    ''' Overrides the base Clone, so a call through ICloneable or a CategoryExplorerObject reference
+    ''' also returns a CategoryItem. IsFavorite is not copied.
     ''' </summary>
-    Public Overridable Shadows Function Clone() As Object
+    Public Overrides Function Clone() As Object
         Return New CategoryItem(Header, Guid, Command, ToolTip) With {
             .AdditionalData = AdditionalData
         }
