@@ -91,14 +91,14 @@ Partial Public Class ComboButton
                 Call InfectMenuItemsWithCommandParameter(ViewModel.Children)
 
                 ' Relative placement with a vertical offset of ActualHeight puts the menu's top at
-                ' the button's bottom. A 24-pixel button opens it 24 pixels below its top-left
-                ' corner.
+                ' the button's bottom, moved down further by DropdownVerticalOffset. A 24-pixel
+                ' button opens it 24 pixels below its top-left corner when that offset is 0.
                 Dim menu As New ContextMenu() With { _
                         .ItemsSource = CType(ContextMenuHelper.Sanitize(ViewModel.Children), IEnumerable), _
                         .PlacementTarget = Me, _
                         .Placement = Primitives.PlacementMode.Relative, _
                         .HorizontalOffset = 0.0, _
-                        .VerticalOffset = Me.ActualHeight _
+                        .VerticalOffset = Me.ActualHeight + Me.DropdownVerticalOffset _
                     }
 
                 ' The horizontal offset setting applies only to BottomRight. BottomLeft stays
@@ -168,6 +168,12 @@ Partial Public Class ComboButton
     Protected Overrides Sub OnPropertyChanged(ByVal e As DependencyPropertyChangedEventArgs)
         MyBase.OnPropertyChanged(e)
 
+        ' The old view model's handler goes first, whatever the new DataContext is.
+        Dim oldViewModel As IComboButtonViewModel = TryCast(e.OldValue, IComboButtonViewModel)
+        If e.Property Is DataContextProperty AndAlso oldViewModel IsNot Nothing AndAlso oldViewModel.Children IsNot Nothing Then
+            RemoveHandler oldViewModel.Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
+        End If
+
         ' Only a menu-mode view model with children gets parents and listeners wired. Other
         ' DataContexts are ignored.
         If e.Property Is DataContextProperty AndAlso TypeOf DataContext Is IComboButtonViewModel AndAlso ViewModel.Mode <> IComboButtonViewModel.ComboButtonMode.Command AndAlso ViewModel.Children IsNot Nothing Then
@@ -176,11 +182,8 @@ Partial Public Class ComboButton
             Next
 
             ToggleVisibleState()
-            ' The old view model's handler goes first. Removing before adding on the new one keeps
-            ' a repeated assignment from subscribing twice.
-            If e.OldValue IsNot Nothing Then
-                RemoveHandler DirectCast(e.OldValue, IComboButtonViewModel).Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
-            End If
+            ' Removing before adding on the new one keeps a repeated assignment from subscribing
+            ' twice.
             RemoveHandler ViewModel.Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
             AddHandler ViewModel.Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
         End If

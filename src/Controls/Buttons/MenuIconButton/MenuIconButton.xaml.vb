@@ -135,21 +135,22 @@ Public Class MenuIconButton
 
 
     ''' <summary>
-    ''' On each DataContext change, Parent links are rebuilt and the collection handler moves from
-    ''' the old view model to the new one.
+    ''' On each DataContext change, the collection handler leaves the old view model, whatever the
+    ''' new DataContext is; Parent links are rebuilt and the handler is added on a new view model.
     ''' </summary>
     Protected Overrides Sub OnPropertyChanged(e As DependencyPropertyChangedEventArgs)
         MyBase.OnPropertyChanged(e)
         If e.Property IsNot FrameworkElement.DataContextProperty Then
             Return
         End If
+        Dim oldViewModel As IMenuIconButtonViewModel = TryCast(e.OldValue, IMenuIconButtonViewModel)
+        If oldViewModel IsNot Nothing AndAlso oldViewModel.Children IsNot Nothing Then
+            RemoveHandler oldViewModel.Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
+        End If
         If Not ViewModel Is Nothing Then
             For Each child As IContextMenuItem In ViewModel.Children
                 SetParent(child)
             Next
-            If e.OldValue IsNot Nothing Then
-                RemoveHandler DirectCast(e.OldValue, IMenuIconButtonViewModel).Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
-            End If
             ' Removing the handler before adding it keeps it from being attached twice when the
             ' same view model is set again.
             RemoveHandler ViewModel.Children.CollectionChanged, AddressOf ViewModel_Children_CollectionChanged
