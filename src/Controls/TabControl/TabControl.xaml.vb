@@ -27,9 +27,9 @@ Public Class TabControl
         ' control's own event is handled.
         If sender IsNot e.OriginalSource Then Return
         ' The selected content becomes active and every other IActiveState content inactive. The
-        ' base TabItem.Update ignores Nothing data.
+        ' base TabItem.Update ignores Nothing data. With no selection, every content is inactive.
         Dim SelectedItem = ViewModel.SelectedItem
-        If TypeOf SelectedItem.Content Is IActiveState Then
+        If TypeOf SelectedItem?.Content Is IActiveState Then
             DirectCast(SelectedItem.Content, IActiveState).IsActive = True
         End If
         For Each child In ViewModel.Children
@@ -37,7 +37,7 @@ Public Class TabControl
                 DirectCast(child.Content, IActiveState).IsActive = False
             End If
         Next
-        SelectedItem.Update(Nothing)
+        SelectedItem?.Update(Nothing)
     End Sub
 End Class
 End Namespace

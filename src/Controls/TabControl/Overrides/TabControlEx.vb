@@ -136,7 +136,7 @@ Namespace Controls.TabControl.Overrides
                 .ContentTemplate = Me.SelectedContentTemplate,
                 .ContentTemplateSelector = Me.SelectedContentTemplateSelector,
                 .ContentStringFormat = Me.SelectedContentStringFormat,
-                .DataContext = contentView.DataContext,
+                .DataContext = contentView?.DataContext,
                 .Visibility = System.Windows.Visibility.Collapsed,
                 .Tag = If(TypeOf item Is System.Windows.Controls.TabItem, item, Me.ItemContainerGenerator.ContainerFromItem(item))
                 }
@@ -146,20 +146,22 @@ Namespace Controls.TabControl.Overrides
         End Function
 
         ''' <summary>
-        ''' For a TabItem, the match uses its ITabItem's Content. Presenters match by reference on
-        ''' their view's DataContext, so tabs sharing one content object share a presenter.
+        ''' For a TabItem, or the ITabItem data item it holds, the match uses the ITabItem's Content.
+        ''' Presenters match by reference on their view's DataContext, so tabs sharing one content
+        ''' object share a presenter.
         ''' </summary>
         Private Function FindChildContentPresenter(data As Object) As ContentPresenter
             If TypeOf data Is System.Windows.Controls.TabItem Then
-                data = DirectCast(DirectCast(data, System.Windows.Controls.TabItem).Content, Interfaces.ITabItem).Content
+                data = DirectCast(data, System.Windows.Controls.TabItem).Content
             End If
+            If TypeOf data Is Interfaces.ITabItem Then data = DirectCast(data, Interfaces.ITabItem).Content
 
             If data Is Nothing Then Return Nothing
 
             If itemsHolderPanel Is Nothing Then Return Nothing
 
             For Each presenter In itemsHolderPanel.Children.Cast(Of ContentPresenter)()
-                If CType(presenter.Content, FrameworkElement).DataContext Is data Then Return presenter
+                If CType(presenter.Content, FrameworkElement)?.DataContext Is data Then Return presenter
             Next
             Return Nothing
         End Function
