@@ -66,13 +66,13 @@ Public Class Wizard
         End Set
     End Property
     ''' <summary>
-    ''' Replacing the collection always restarts at the first page. An empty collection leaves
-    ''' SelectedPage as Nothing.
+    ''' Replacing the collection always restarts at the first page. An empty collection, or none,
+    ''' leaves SelectedPage as Nothing.
     ''' </summary>
     Private Shared Sub PagesPropertyChanged(depObject As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim wizardControl = CType(depObject, Wizard)
 
-        wizardControl.SelectedPage = wizardControl.Pages.FirstOrDefault()
+        wizardControl.SelectedPage = wizardControl.Pages?.FirstOrDefault()
         ' CanExecute of Back and Next depends on both Pages and SelectedPage, so bound buttons
         ' must re-query after either one changes.
         wizardControl._moveToPrevPage.OnCanExecuteChanged()
@@ -91,7 +91,7 @@ Public Class Wizard
 
     ''' <summary>
     ''' Only the newly selected page is notified. The page it replaces gets no deactivation call.
-    ''' The index is -1 when the page is not in Pages.
+    ''' The index is -1 when the page is not in Pages or Pages is Nothing.
     ''' </summary>
     Private Shared Sub SelectedPageProperyChanged(depObject As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim wizardControl As Wizard = CType(depObject, Wizard)
@@ -99,7 +99,7 @@ Public Class Wizard
         ' Activate
         Dim activatedPage As IWizardPage = TryCast(e.NewValue, IWizardPage)
         If activatedPage IsNot Nothing Then
-            Dim e1 = New PageActivatedEventArgs() With {.PageIndex = wizardControl.Pages.IndexOf(activatedPage)}
+            Dim e1 = New PageActivatedEventArgs() With {.PageIndex = If(wizardControl.Pages?.IndexOf(activatedPage), -1)}
             activatedPage.OnPageActivated(e1)
         End If
 
