@@ -108,6 +108,10 @@ Namespace Controls.PermissionButtons.Classes
 		Private Sub New()
 		End Sub
 
+		' RequerySuggested holds its handlers weakly, so each button's handler is kept here for as
+		' long as the button lives.
+		Private Shared ReadOnly _handlers As New Runtime.CompilerServices.ConditionalWeakTable(Of DependencyObject, EventHandler)
+
 		Public Shared Sub OnCommandChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
 	
 			Dim permButton As IPermissionButtonBase
@@ -122,9 +126,15 @@ Namespace Controls.PermissionButtons.Classes
 			permButton = CType(dp, IPermissionButtonBase)
 			oldCommand = TryCast(e.OldValue, IPermissionCommand)
 			newCommand = TryCast(e.NewValue, IPermissionCommand)
+			Dim handler As EventHandler = _handlers.GetValue(dp, Function(d) AddressOf DirectCast(d, IPermissionButtonBase).OnCanExecuteChanged)
 
-			' Disconnect
-			If oldCommand IsNot Nothing Then RemoveHandler Input.CommandManager.RequerySuggested, AddressOf permButton.OnCanExecuteChanged
+			' Disconnect. The lock of a denied old command is released; a denied new command sets
+			' it again below.
+			If oldCommand IsNot Nothing Then RemoveHandler Input.CommandManager.RequerySuggested, handler
+			If permButton.VisibilityLock Then
+				permButton.VisibilityLock = False
+				dp.ClearValue(UIElement.VisibilityProperty)
+			End If
 
 			' Connect
 			If newCommand IsNot Nothing Then
@@ -138,7 +148,7 @@ Namespace Controls.PermissionButtons.Classes
 				End If
 
 				' Subscribe to can execute changed
-				If newCommand.MayExecuteChanges Then AddHandler Input.CommandManager.RequerySuggested, AddressOf permButton.OnCanExecuteChanged
+				If newCommand.MayExecuteChanges Then AddHandler Input.CommandManager.RequerySuggested, handler
 			End If
 		End Sub
 
