@@ -36,11 +36,11 @@ Namespace Controls
 
 
         Public Shared AdditionalContentProperty As DependencyProperty = DependencyProperty.Register("AdditionalContent", GetType(DataTemplate), GetType(InfoPanel))
-        Public Property AdditionalContent As Object
+        Public Property AdditionalContent As DataTemplate
             Get
                 Return GetValue(AdditionalContentProperty)
             End Get
-            Set(ByVal value As Object)
+            Set(ByVal value As DataTemplate)
                 SetValue(AdditionalContentProperty, value)
             End Set
         End Property

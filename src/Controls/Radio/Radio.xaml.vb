@@ -47,7 +47,7 @@ Public Class Radio
     Private Shared Sub OnSelectedItemChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
         Dim TargetControl As Radio = dp
         For Each obj As RadioItem In TargetControl.RadioList.ItemsSource
-            If obj.Key.Equals(e.NewValue) Then
+            If Object.Equals(obj.Key, e.NewValue) Then
                 If TargetControl.RadioList.SelectedItem IsNot obj Then TargetControl.RadioList.SelectedItem = obj
             End If
         Next
