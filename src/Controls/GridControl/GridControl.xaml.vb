@@ -173,7 +173,7 @@ Public Class GridControl
 
             Dim newModel = TryCast(DataContext, IGridControlViewModel)
             Dim oldModel = TryCast(e.OldValue, IGridControlViewModel)
-            If newModel Is Nothing OrElse newModel Is oldModel Then Return
+            If newModel Is oldModel Then Return
 
             If oldModel IsNot Nothing Then
                 ' The outgoing model's columns are cached under its Guid before the grid's columns
@@ -192,6 +192,8 @@ Public Class GridControl
                 If TypeOf oldModel Is IVolatileGridControlViewModel Then RemoveHandler DirectCast(oldModel, IVolatileGridControlViewModel).TargetUpdated, AddressOf ViewModel_TargetUpdated
                 RemoveHandler oldModel.ItemDisplayChanged, AddressOf ViewModel_ItemDisplayChanged
             End If
+            ' With no new model the outgoing one is let go above, and the grid is left as it is.
+            If newModel Is Nothing Then Return
 
             RemoveHandler newModel.ItemDisplayChanged, AddressOf ViewModel_ItemDisplayChanged
             AddHandler newModel.ItemDisplayChanged, AddressOf ViewModel_ItemDisplayChanged
@@ -287,6 +289,8 @@ Public Class GridControl
 
     Private Sub PART_FilterPanelMRUComboBox_SelectionChanged(sender As Object, e As Windows.Controls.SelectionChangedEventArgs)
         Dim criteria As CriteriaOperatorInfo = DirectCast(DirectCast(sender, Windows.Controls.ComboBox).SelectedItem, CriteriaOperatorInfo)
+        ' A cleared selection picks no filter, so the grid keeps the one it has.
+        If criteria Is Nothing Then Return
         MainGridControl.FilterCriteria = criteria.FilterOperator
     End Sub
 
@@ -351,7 +355,7 @@ Public Class GridControl
             If disposing Then
                 ''The ViewModel is still destroyed, yet the view is still referenced through the collection.
                 ''Therefore, the GridControl must removed the reference to the ViewModel's event handlers.
-                RemoveHandler ViewModel.ItemDisplayChanged, AddressOf ViewModel_ItemDisplayChanged
+                If TypeOf DataContext Is IGridControlViewModel Then RemoveHandler ViewModel.ItemDisplayChanged, AddressOf ViewModel_ItemDisplayChanged
 
                 If TypeOf DataContext Is IVolatileGridControlViewModel Then RemoveHandler DirectCast(DataContext, IVolatileGridControlViewModel).TargetUpdated, AddressOf ViewModel_TargetUpdated
                 If TypeOf DataContext Is IDisposable Then DirectCast(DataContext, IDisposable).Dispose()

@@ -55,8 +55,9 @@ Namespace Controls.GridControl.Classes
                        Optional isSearchCollapsable As Boolean = True,
                        Optional infiniteScrolling As Boolean = False)
             MyBase.New(guid, columns, columnMenuItems, allowMultiSelect, isSearchCollapsable, infiniteScrolling)
-            ' This subscribes to the collection instance present at construction. Each add, remove
-            ' or clear on that instance is reported as a TotalItemCount change.
+            ' This subscribes to the collection instance present at construction, and a refresh
+            ' moves the subscription to its new collection. Each add, remove or clear on the
+            ' subscribed instance is reported as a TotalItemCount change.
             AddHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
             ' Without a factory, a default ViewFinderFactory supplies the string-keyed cell view
             ' finder.
@@ -97,7 +98,7 @@ Namespace Controls.GridControl.Classes
 
 #End Region
 
-        Private Sub Items_CollectionChanged(ByVal sender As Object, ByVal e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)
+        Protected Sub Items_CollectionChanged(ByVal sender As Object, ByVal e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)
             NotifyPropertyChanged("TotalItemCount")
         End Sub
 
@@ -145,15 +146,19 @@ Namespace Controls.GridControl.Classes
             Me.IsLoading = True
             Try
                 ' preserve column layout brakes
-                _items = New BindableCollection(Of T)(Await GetItems())
+                Dim rows = Await GetItems()
+                RemoveHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
+                _items = New BindableCollection(Of T)(rows)
+                AddHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
 
                 ' This counts the new collection, e.g. GetItems yielding 250 rows sets
                 ' TotalItemCount to 250. FilteredItemCount is left untouched.
                 TotalItemCount = _items.Count
             Catch ex As Exception
+                Logger.Instance?.LogException(ex, $"GRID={Guid}")
             Finally
-                ' This runs on success and failure alike. An exception from GetItems is swallowed,
-                ' which leaves the previous Items and TotalItemCount in place.
+                ' This runs on success and failure alike. An exception from GetItems is logged,
+                ' and the previous Items and TotalItemCount stay in place.
                 Me.IsLoading = False
             End Try
             ' Items is reassigned rather than refilled, so the view learns of the new collection

@@ -107,9 +107,15 @@ Namespace Controls.GridControl.Classes
             IsLoaded = True
             IsLoading = True
             Try
-                _items = New BindableCollection(Of T)(Await GetItems())
+                Dim rows = Await GetItems()
+                RemoveHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
+                _items = New BindableCollection(Of T)(rows)
+                AddHandler _items.CollectionChanged, AddressOf Items_CollectionChanged
                 TotalItemCount = _items.Count
             Catch ex As Exception
+                ' The rows are marked not loaded again, so the next activation retries.
+                IsLoaded = False
+                Logger.Instance?.LogException(ex, $"GRID={Guid}")
             Finally
                 IsLoading = False
             End Try

@@ -58,8 +58,9 @@ Namespace Controls.GridControl.Controls
             ' Requires a templated parent that is a UIElement with an adorner layer above it;
             ' otherwise the cast or the Add fails.
             _layer = AdornerLayer.GetAdornerLayer(DirectCast(TemplatedParent, UIElement))
-            ' Starts collapsed; only IsVisibleChanged makes it visible.
-            _lineAdorner = New VerticalLineAdorner(TemplatedParent) With {.LineColor = LineColor, .LineThickness = LineThickness, .Visibility = Visibility.Collapsed}
+            ' Starts with the control's own visibility, since IsVisibleChanged may already have
+            ' fired before Loaded; later changes come through IsVisibleChanged.
+            _lineAdorner = New VerticalLineAdorner(TemplatedParent) With {.LineColor = LineColor, .LineThickness = LineThickness, .Visibility = If(IsVisible, Visibility.Visible, Visibility.Collapsed)}
             _layer.Add(_lineAdorner)
         End Sub
 

@@ -18,7 +18,7 @@ Namespace Controls.GridControl.Controls
         End Sub
 
         ''' <summary>
-        ''' Setting these does not re-render; the new values are used on the next render pass.
+        ''' Setting these redraws the line with the new values.
         ''' </summary>
         Public Property LineColor() As System.Windows.Media.Brush
             Get
@@ -26,6 +26,7 @@ Namespace Controls.GridControl.Controls
             End Get
             Set(ByVal value As System.Windows.Media.Brush)
                 _LineColor = value
+                InvalidateVisual()
             End Set
         End Property
 
@@ -35,6 +36,7 @@ Namespace Controls.GridControl.Controls
             End Get
             Set(ByVal value As Double)
                 _LineThickness = value
+                InvalidateVisual()
             End Set
         End Property
 
