@@ -122,10 +122,15 @@ Namespace Controls.SearchBox
         ''' <param name="dp">The dependency property.</param>
         ''' <param name="e">The <see cref="DependencyPropertyChangedEventArgs"/> containing the event data.</param>
         Private Shared Sub OnCollapsibleChanged(ByVal dp As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
-            ' Only a change to True acts here: the text box is collapsed and starts hidden.
-            ' Changing back to False leaves Visibility and isShown as they are.
+            ' A change to True collapses the text box, which starts hidden. A change back to False
+            ' shows it again at its own width, since toggling needs Collapsible.
+            Dim box = DirectCast(dp, SearchBox)
             If DirectCast(e.NewValue, Boolean) Then
-                DirectCast(dp, SearchBox).Searcher.Visibility = Visibility.Collapsed
+                box.Searcher.Visibility = Visibility.Collapsed
+                box.isShown = False
+            Else
+                box.Searcher.BeginAnimation(WidthProperty, Nothing)
+                box.Searcher.Visibility = Visibility.Visible
             End If
         End Sub
 
@@ -292,11 +297,19 @@ Namespace Controls.SearchBox
             Dim binding As Binding = BindingOperations.GetBinding(Searcher, TextBox.TextProperty)
 
             If binding IsNot Nothing Then
-                ' NewItems holds only added rules. For a Reset it is Nothing, which is why Dispose
-                ' unhooks this handler before clearing the list.
-                For Each rule As ValidationRule In e.NewItems
-                    binding.ValidationRules.Add(rule)
-                Next
+                ' OldItems holds removed rules and NewItems added ones; each is Nothing when the
+                ' change has none. For a Reset both are Nothing, which is why Dispose unhooks this
+                ' handler before clearing the list.
+                If e.OldItems IsNot Nothing Then
+                    For Each rule As ValidationRule In e.OldItems
+                        binding.ValidationRules.Remove(rule)
+                    Next
+                End If
+                If e.NewItems IsNot Nothing Then
+                    For Each rule As ValidationRule In e.NewItems
+                        binding.ValidationRules.Add(rule)
+                    Next
+                End If
             End If
         End Sub
 

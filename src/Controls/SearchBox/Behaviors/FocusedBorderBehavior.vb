@@ -62,8 +62,8 @@ Namespace Controls.SearchBox.Behaviors
         ''' Attaches to the events.
         ''' </summary>
         Protected Overrides Sub OnAttached()
-            ' All four handlers go onto the TextBox itself, and TextBox_Unloaded takes them off
-            ' again.
+            ' All four handlers go onto the TextBox itself. TextBox_Unloaded takes three of them off
+            ' again, and TextBox_Loaded puts those back when the TextBox is loaded again.
             MyBase.OnAttached()
 
             AddHandler AssociatedObject.Unloaded, AddressOf TextBox_Unloaded
@@ -81,6 +81,13 @@ Namespace Controls.SearchBox.Behaviors
             ' Sets the starting border before any focus change. If NormalBrush was never set, its
             ' default is Nothing and the border brush becomes Nothing.
             AssociatedObject.BorderBrush = NormalBrush
+            ' Removing before adding keeps one of each whether or not an Unloaded came first.
+            RemoveHandler AssociatedObject.Unloaded, AddressOf TextBox_Unloaded
+            RemoveHandler AssociatedObject.GotFocus, AddressOf TextBox_GotFocus
+            RemoveHandler AssociatedObject.LostFocus, AddressOf TextBox_LostFocus
+            AddHandler AssociatedObject.Unloaded, AddressOf TextBox_Unloaded
+            AddHandler AssociatedObject.GotFocus, AddressOf TextBox_GotFocus
+            AddHandler AssociatedObject.LostFocus, AddressOf TextBox_LostFocus
         End Sub
 
         ''' <summary>
@@ -109,13 +116,11 @@ Namespace Controls.SearchBox.Behaviors
         ''' <param name="sender">The source of the event.</param>
         ''' <param name="e">The <see cref="EventArgs" /> instance containing the event data.</param>
         Private Sub TextBox_Unloaded(ByVal sender As Object, ByVal e As EventArgs)
-            ' All four handlers are removed here, Loaded included, so after the first Unloaded the
-            ' behavior no longer changes the border. A TextBox that is loaded again keeps whatever
-            ' brush it last had.
+            ' Loaded stays attached, so a TextBox that is loaded again (a tab switch, a new
+            ' template) gets the other three handlers back.
             RemoveHandler AssociatedObject.Unloaded, AddressOf TextBox_Unloaded
             RemoveHandler AssociatedObject.GotFocus, AddressOf TextBox_GotFocus
             RemoveHandler AssociatedObject.LostFocus, AddressOf TextBox_LostFocus
-            RemoveHandler AssociatedObject.Loaded, AddressOf TextBox_Loaded
         End Sub
 
 #End Region
