@@ -51,21 +51,29 @@ Public Class SearchMenu : Inherits UserControl
     ''' <param name="dp"></param>
     ''' <param name="e"></param>
     Private Shared Sub OnSearchablesChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
+        If e.OldValue IsNot Nothing Then RemoveHandler CType(e.OldValue, ObjectModel.ObservableCollection(Of ISearchable)).CollectionChanged, AddressOf Searchables_CollectionChanged
         If e.NewValue IsNot Nothing Then
             Dim collection = CType(e.NewValue, ObjectModel.ObservableCollection(Of ISearchable))
-            ' The tree shows a copy, not the collection itself. The reference check in TextChanged
-            ' therefore fails until the first short search text puts Searchables back.
-            Dim n = New List(Of ISearchable)(collection)
+            ' The tree shows the collection itself, so entries added later appear in it, and the
+            ' handler gives them their TopLevelParent.
+            AddHandler collection.CollectionChanged, AddressOf Searchables_CollectionChanged
 
             ' Assign top level parent to be itself for all top-level entries
-            For Each searchable In n
+            For Each searchable In collection
                 ' Every nested entry at any depth gets the top-level entry it sits under as its
                 ' TopLevelParent.
                 AssignParent(searchable, searchable)
             Next
 
-            CType(dp, SearchMenu).SearchablesTree.ItemsSource = n
+            CType(dp, SearchMenu).SearchablesTree.ItemsSource = collection
         End If
+    End Sub
+
+    Private Shared Sub Searchables_CollectionChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs)
+        If e.NewItems Is Nothing Then Return
+        For Each searchable As ISearchable In e.NewItems
+            AssignParent(searchable, searchable)
+        Next
     End Sub
     ''' <summary>
     ''' A simple representation of the managed collection. ApplyFilter should be used to search through it.
@@ -231,7 +239,10 @@ Public Class SearchMenu : Inherits UserControl
             Next
             SearchablesTree.ItemsSource = Searchables
         Else
-            Dim filtered = Await ApplyFilter(Searchables, SearchText)
+            Dim text = SearchText
+            Dim filtered = Await ApplyFilter(Searchables, text)
+            ' A later change of the text has set the tree already; this result is stale.
+            If text <> SearchText Then Return
             SearchablesTree.ItemsSource = filtered
             ' Done to enable the treeview's bound collectionview (that tracks Selected Items) to grab the focus
             ' Otherwise, whenever the new filter is applied, scrollhost scrolls to top.  Doing this is a
@@ -257,7 +268,7 @@ Public Class SearchMenu : Inherits UserControl
 
         If filtered Is Nothing Then Return Nothing
 
-        Dim results As New List(Of ISearchableFamily)
+        Dim results As New List(Of ISearchable)
 
         ' Top level families that matched keep all of their children
         For Each i In filtered
@@ -267,13 +278,15 @@ Public Class SearchMenu : Inherits UserControl
             If CType(i, ISearchableChild).TopLevelParent Is Nothing AndAlso TypeOf i Is ISearchableFamily Then
                 ' A matched top-level family is rebuilt with all of its children. Filter does not
                 ' descend into a family that matched, so none of its children are also in
-                ' filtered. A matched top-level entry that is not a family appears in neither
-                ' loop.
+                ' filtered.
                 Dim family As New SearchableFamily(i.DisplayText, i.IconValue) With {.IsExpanded = True}
                 For Each child In CType(i, ISearchableFamily).Children
                     family.Children.Add(child, False)
                 Next
                 results.Add(family)
+            ElseIf CType(i, ISearchableChild).TopLevelParent Is Nothing Then
+                ' A matched top-level entry that is not a family is listed as it is.
+                results.Add(i)
             End If
         Next
 
@@ -283,7 +296,7 @@ Public Class SearchMenu : Inherits UserControl
             If parent IsNot Nothing Then
                 ' Groups are matched by title, so two top-level parents with the same DisplayText
                 ' share one group.
-                Dim existing = results.FirstOrDefault(Function(f) CType(f, ISearchable).DisplayText = parent.DisplayText)
+                Dim existing = results.OfType(Of ISearchableFamily)().FirstOrDefault(Function(f) CType(f, ISearchable).DisplayText = parent.DisplayText)
                 If existing IsNot Nothing Then
                     existing.Children.Add(s, False)
                 Else
