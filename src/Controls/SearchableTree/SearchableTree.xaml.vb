@@ -196,10 +196,15 @@ Public Class SearchableTree
 
     Public ReadOnly Property RenameItemCommand As IPermissionCommand = New RelayCommand(AddressOf RenameItemAction)
 
+    ''' <summary>
+    ''' The menu passes the right-clicked item as the parameter; RightClickedItem may already be
+    ''' cleared by the menu's Closed handler when this runs.
+    ''' </summary>
     Private Sub RenameItemAction(sender As Object)
-        If RightClickedItem IsNot Nothing AndAlso RightClickedItem.IsEditable = True Then
-            RightClickedItem.InEditMode = True
-            Me.PendingItem = RightClickedItem
+        Dim item As ISearchableTreeItem = sender
+        If item IsNot Nothing AndAlso item.IsEditable = True Then
+            item.InEditMode = True
+            Me.PendingItem = item
         End If
     End Sub
 
@@ -432,17 +437,18 @@ Public Class SearchableTree
             Return
         End If
 
+        ' Set before any Await: once the handler awaits, the routed event has already moved on.
+        If e.ClickCount > 1 Then
+            e.Handled = True
+        End If
+
         ' Clicking another item first commits the pending edit.
-        If PendingItem IsNot Nothing AndAlso PendingItem IsNot item Then
+        If PendingItem IsNot Nothing AndAlso PendingItem IsNot item AndAlso _pendingTextBox IsNot Nothing Then
             Await CommitChangesCore(_pendingTextBox)
         End If
 
         If e.ClickCount = 2 AndAlso item.DoubleClickCommand IsNot Nothing AndAlso item.DoubleClickCommand.MayExecute(item.CommandParameter) Then
             item.DoubleClickCommand.Execute(item)
-        End If
-
-        If e.ClickCount > 1 Then
-            e.Handled = True
         End If
     End Sub
 
@@ -570,8 +576,10 @@ Public Class SearchableTree
                 End If
 
                 ' The header is updated before CreateKeyedItem, so the view model receives the
-                ' typed name on the placeholder.
+                ' typed name on the placeholder. Edit mode ends before the Await, as for a rename,
+                ' so a click or key while the view model works does not commit the placeholder again.
                 selItem.UpdateHeader(box.Text)
+                selItem.InEditMode = False
                 Dim createdItem As ISearchableTreeItem = Await ViewModel.CreateKeyedItem(selItem)
                 ' The placeholder is removed whatever the outcome. If CreateKeyedItem returns
                 ' Nothing, the new entry simply disappears.
