@@ -73,10 +73,10 @@ Public Class LineGraphViewModel
         If e.PropertyName <> "Shown" Then Return
         If Shown <> Visibility.Visible Then Return
         If Not _dirty Then Return
-        Await UpdateViewModelState(DataHolders)
-        ' Cleared only after the refresh completes. A change that arrives while the graph is
-        ' visible refreshes directly and does not need the flag.
+        ' Cleared before the refresh starts, so a change missed while it runs marks it again. A
+        ' change that arrives while the graph is visible refreshes directly and needs no flag.
         _dirty = False
+        Await UpdateViewModelState(DataHolders)
     End Sub
 
     Private _shown As Visibility
@@ -327,11 +327,18 @@ Public Class LineGraphViewModel
 #Region "State Management"
 
 
+    ''' <summary>
+    ''' Counts the refreshes begun, so a fetch that ends after a later one has begun is dropped.
+    ''' </summary>
+    Private _updateCount As Integer = 0
+
     Private Async Function UpdateViewModelState(selection As Object) As Task
+        Dim update = Interlocked.Increment(_updateCount)
         If selection Is Nothing Then
             StateViewModel = StateLookup(GraphState.Invalid)
         Else
-            StateViewModel = Await GetStateAsync(selection)
+            Dim state = Await GetStateAsync(selection)
+            If update = _updateCount Then StateViewModel = state
         End If
     End Function
 

@@ -66,8 +66,8 @@ Partial Public Class LineGraphControl
         
         'handle disposing the viewmodel
         AddHandler Unloaded, AddressOf OnUnloaded
-        ' Both Unloaded and shutdown dispose the data context, so Dispose can run more than once.
-        ' The view model's Dispose must tolerate repeated calls.
+        ' Unloaded or shutdown disposes the data context, whichever comes first; Unloaded can
+        ' come more than once, so the view model's Dispose must tolerate repeated calls.
         AddHandler Dispatcher.ShutdownStarted, AddressOf OnDispatcherShutDownStarted
         
         ' Status MUST be set to HIDDEN to avoid an unexpected behavior!!!
@@ -93,6 +93,8 @@ Partial Public Class LineGraphControl
     ''' </summary>
     Private Sub OnUnloaded(sender As Object, e As EventArgs)
         DisposeDataContext()
+        ' The view model is disposed already, so the dispatcher need not keep this control.
+        RemoveHandler Dispatcher.ShutdownStarted, AddressOf OnDispatcherShutDownStarted
     End Sub
     
     ''' <summary>
