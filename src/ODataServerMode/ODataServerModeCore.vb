@@ -108,8 +108,9 @@ Namespace ODataServerMode
         End Function
 
         ''' <summary>
-        ''' Each value once, in the order first met. Any failure while building or running the
-        ''' query gives an empty array instead of an exception.
+        ''' Each value once, in the order first met, and no more than maxCount of them when it is
+        ''' above zero. Any failure while building or running the query gives an empty array
+        ''' instead of an exception.
         ''' </summary>
         Protected Overrides Function GetUniqueValuesInternal(ByVal expression As CriteriaOperator, ByVal maxCount As Integer, ByVal filter As CriteriaOperator) As Object()
             Try
@@ -117,6 +118,8 @@ Namespace ODataServerMode
                 Dim resultList = New List(Of Object)()
                 For Each value As Object In queryCore
                     If Not resultList.Contains(value) Then resultList.Add(value)
+                    ' Stops reading the source once enough values are found.
+                    If maxCount > 0 AndAlso resultList.Count >= maxCount Then Exit For
                 Next value
 
                 Return resultList.ToArray()

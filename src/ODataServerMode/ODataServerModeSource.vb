@@ -313,9 +313,11 @@ Namespace ODataServerMode
 
         Public Shared Sub CopyEventDelegates(Of T)(ByVal sourceObject As T, ByVal targetObject As T, ByVal eventName As String)
             ' For an event named X, VB stores its delegate in a private field named XEvent. The
-            ' whole multicast delegate is shared, so both objects raise to the same handlers.
-            Dim eventField As FieldInfo = sourceObject.GetType().GetField((eventName + "Event"), BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic)
-            If eventField Is Nothing Then Throw New System.ArgumentException(String.Format("{0} is not an event on {1}", eventName, sourceObject.GetType().Name), "eventName")
+            ' whole multicast delegate is shared, so both objects raise to the same handlers. The
+            ' field is looked up on T, which declares it, as a private field of a base class is
+            ' not found on a derived runtime type.
+            Dim eventField As FieldInfo = GetType(T).GetField((eventName + "Event"), BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic)
+            If eventField Is Nothing Then Throw New System.ArgumentException(String.Format("{0} is not an event on {1}", eventName, GetType(T).Name), "eventName")
             Dim eventDelegate As [Delegate] = TryCast(eventField.GetValue(sourceObject), [Delegate])
             If eventDelegate IsNot Nothing Then eventField.SetValue(targetObject, eventDelegate)
         End Sub

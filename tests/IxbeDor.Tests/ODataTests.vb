@@ -134,6 +134,12 @@ Public Class ODataCriteriaForFilterTests
     End Sub
 
     <Fact>
+    Public Sub ADateConstantOnTheLeftKeepsTheDirection()
+        Dim criteria = New BinaryOperator(New OperandValue(New DateTime(2024, 1, 15)), New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born")), BinaryOperatorType.Greater)
+        Assert.Equal({2, 4}, Ids(People().Where(Compare(Prop("Id"), 5, BinaryOperatorType.NotEqual)).Where(criteria)))
+    End Sub
+
+    <Fact>
     Public Sub ANullTestOnADateTestsTheRawValue()
         Assert.Equal({5}, Ids(People().Where(New FunctionOperator(FunctionOperatorType.IsNull, New FunctionOperator(FunctionOperatorType.GetDate, Prop("Born"))))))
     End Sub
@@ -148,6 +154,7 @@ Public Class ODataServerModeCoreTests
         core.Apply(New FunctionOperator(FunctionOperatorType.Contains, Prop("Name"), New OperandValue("a")), {New ServerModeOrderDescriptor(Prop("Name"), True)}, 0, Nothing, Nothing)
         Assert.Equal({5, 3, 1}, Ids(core.GetAllFilteredAndSortedRows()))
         Assert.Equal({30, 40}, core.GetUniqueColumnValues(Prop("Age"), 0, True).Cast(Of Integer)())
+        Assert.Equal({30}, core.GetUniqueColumnValues(Prop("Age"), 1, True).Cast(Of Integer)())
     End Sub
 
     <Fact>
@@ -236,6 +243,17 @@ Public Class ODataServerModeSourceTests
     End Sub
 
     <Fact>
+    Public Sub ADerivedSourceClonesWithItsHandlers()
+        Dim src As New Source() With {.Query = Service()}
+        Dim raised As New List(Of Object)
+        AddHandler src.ExceptionThrown, Sub(s, e) raised.Add(s)
+        Dim clone = DirectCast(DirectCast(src, IDXCloneable).DXClone(), ODataServerModeSource)
+        Assert.Equal(GetType(ODataPerson), clone.ElementType)
+        clone.OnExceptionThrown(Nothing)
+        Assert.Same(clone, raised.Single())
+    End Sub
+
+    <Fact>
     Public Sub ChangesWaitForTheOutermostEndInit()
         Dim src As New ODataServerModeSource()
         Dim events = Resets(src)
@@ -255,8 +273,11 @@ Public Class ODataServerModeSourceTests
         Dim owner As New Owner()
         Dim list As New ODataServerModeFrontEnd(owner, New ServerModeCoreExtender())
         Assert.Equal(0, list.Count)
+        Dim events As New List(Of ListChangedType)
+        AddHandler list.ListChanged, Sub(s, e) events.Add(e.ListChangedType)
         owner.Ready = True
         list.CatchUp()
+        Assert.Equal({ListChangedType.Reset}, events.ToArray())
         list.Apply(Compare(Prop("Name"), "B", BinaryOperatorType.Greater), {New ServerModeOrderDescriptor(Prop("Name"), False)}, 0, Nothing, Nothing)
         Assert.Equal({3}, Ids(list))
         Assert.Equal(3, list.GetRowKey(0))

@@ -43,11 +43,18 @@ Public Class CriteriaForFilter
 
         Dim resultOP1 = Process(op1)
         Dim resultOP2 = Process(op2)
-        ' GetDate may stand on either side. The second try passes the operands swapped but keeps
-        ' the operator type unchanged.
+        ' GetDate may stand on either side. The second try passes the operands swapped and the
+        ' ordering mirrored, so a constant on the left keeps the comparison's direction.
         Dim newCriteria = CheckGetDateFunction(fixedTheOperator.OperatorType, resultOP1, resultOP2)
         If Object.ReferenceEquals(newCriteria, Nothing) Then
-            newCriteria = CheckGetDateFunction(fixedTheOperator.OperatorType, resultOP2, resultOP1)
+            Dim mirrored = fixedTheOperator.OperatorType
+            Select Case mirrored
+                Case BinaryOperatorType.Greater : mirrored = BinaryOperatorType.Less
+                Case BinaryOperatorType.GreaterOrEqual : mirrored = BinaryOperatorType.LessOrEqual
+                Case BinaryOperatorType.Less : mirrored = BinaryOperatorType.Greater
+                Case BinaryOperatorType.LessOrEqual : mirrored = BinaryOperatorType.GreaterOrEqual
+            End Select
+            newCriteria = CheckGetDateFunction(mirrored, resultOP2, resultOP1)
         End If
 
         ' Nothing from both tries means there is no GetDate side, or the constant is not a

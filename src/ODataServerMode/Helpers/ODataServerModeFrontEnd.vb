@@ -144,8 +144,8 @@ Namespace ODataServerMode.Helpers
                 recreateWrapper = True
             End If
 
-            ' A readiness change swaps between the design-time and runtime wrappers but raises no
-            ' ListChanged itself.
+            ' A readiness change swaps between the design-time and runtime wrappers, and the rows
+            ' are reread as after any other rebuild.
             If _IsReadyForTakeOff <> Owner.IsReadyForTakeOff() Then
                 _IsReadyForTakeOff = Owner.IsReadyForTakeOff()
                 recreateList = True
@@ -160,7 +160,7 @@ Namespace ODataServerMode.Helpers
             If resetList Then
                 OnListChanged(New ListChangedEventArgs(ListChangedType.PropertyDescriptorChanged, -1))
             End If
-            If recreateWrapper Then
+            If recreateWrapper OrElse recreateList Then
                 OnListChanged(New ListChangedEventArgs(ListChangedType.Reset, -1))
             End If
         End Sub
