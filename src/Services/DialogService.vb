@@ -22,7 +22,7 @@ Namespace Services
                                    DependencyProperty.RegisterAttached("AssociatedService", GetType(IDialogService), GetType(DialogService), New FrameworkPropertyMetadata(New PropertyChangedCallback(AddressOf OnAssociatedServiceChanged)))
 
         Public Shared ReadOnly DialogServiceTemplatesProperty As DependencyProperty = _
-                           DependencyProperty.RegisterAttached("DeialogServiceTemplates", GetType(List(Of DataTemplate)), GetType(DialogService), New FrameworkPropertyMetadata(New List(Of DataTemplate)))
+                           DependencyProperty.RegisterAttached("DeialogServiceTemplates", GetType(List(Of DataTemplate)), GetType(DialogService), New FrameworkPropertyMetadata(Nothing))
 
         Public Shared Sub SetAssociatedService(element As UIElement, value As IDialogService)
             element.SetValue(AssociatedServiceProperty, value)
@@ -43,8 +43,13 @@ Namespace Services
             End If
         End Sub
 
+        ''' <summary>
+        ''' Each element gets its own list on first read, so templates added in XAML stay with it.
+        ''' </summary>
         Public Shared Function GetDialogServiceTemplates(element As UIElement) As List(Of DataTemplate)
-            Return DirectCast(element.GetValue(DialogServiceTemplatesProperty), List(Of DataTemplate))
+            Dim templates = DirectCast(element.GetValue(DialogServiceTemplatesProperty), List(Of DataTemplate))
+            If templates Is Nothing Then templates = New List(Of DataTemplate) : element.SetValue(DialogServiceTemplatesProperty, templates)
+            Return templates
         End Function
 
         Public Shared Sub SetDialogServiceTemplates(element As UIElement, value As List(Of DataTemplate))
@@ -396,11 +401,11 @@ Namespace Services
                     }
                 If canResize Then
                     win.ResizeMode = ResizeMode.CanResize
-                    ' Requires the view to be a Control, or the cast fails. The extra 32 and 48
+                    ' Any FrameworkElement view, a ContentPresenter too. The extra 32 and 48
                     ' leave room for the window frame: a view with MinWidth 300 gives a window
                     ' MinWidth of 332.
-                    win.MinWidth = DirectCast(view, Control).MinWidth + 32
-                    win.MinHeight = DirectCast(view, Control).MinHeight + 48
+                    win.MinWidth = DirectCast(view, FrameworkElement).MinWidth + 32
+                    win.MinHeight = DirectCast(view, FrameworkElement).MinHeight + 48
                 End If
                 If title IsNot Nothing Then
                     win.Title = title
@@ -455,11 +460,10 @@ Namespace Services
                 End If
 
             End If
-            ' The action is subscribed only when the view model implements
-            ' IWindowClosingValidator; for any other view model it is never called. The lambda is
-            ' not detached by WindowClosedHandler.
+            ' The action is called on close for any view model. The lambda is not detached by
+            ' WindowClosedHandler.
+            AddHandler win.Closed, Sub(sender As Object, e As EventArgs) action(sender, e)
             If TypeOf (viewModel) Is IWindowClosingValidator Then
-                AddHandler win.Closed, Sub(sender As Object, e As EventArgs) action(sender, e)
                 AddHandler win.Closing, AddressOf WindowClosingHandler
                 AddHandler win.Closed, AddressOf WindowClosedHandler
             End If
@@ -479,13 +483,14 @@ Namespace Services
         End Sub
 
         ''' <summary>
-        ''' Cancels the close only when the window's own DataContext is an IWindowClosingValidator
-        ''' whose CanClose returns False. Any other DataContext, including Nothing, lets the window
-        ''' close.
+        ''' Cancels the close only when the window's DataContext, or else that of the view it
+        ''' wraps, is an IWindowClosingValidator whose CanClose returns False. Any other
+        ''' DataContext, including Nothing, lets the window close.
         ''' </summary>
         Private Sub WindowClosingHandler(sender As Object, e As CancelEventArgs)
 
-            Dim viewModel = TryCast(DirectCast(sender, Window).DataContext, IWindowClosingValidator)
+            Dim win = DirectCast(sender, Window)
+            Dim viewModel = TryCast(If(win.DataContext, TryCast(win.Content, FrameworkElement)?.DataContext), IWindowClosingValidator)
             If viewModel IsNot Nothing AndAlso Not viewModel.CanClose() Then
                 e.Cancel = True
             End If
