@@ -23,13 +23,19 @@ Namespace MessagingService.Notifications
                     returnVal = Nothing
                 Else
                     ' Int32Rect.Empty copies the whole bitmap, and FromEmptyOptions keeps its
-                    ' original pixel size.
-                    returnVal = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(iconBitmap.GetHbitmap(),
+                    ' original pixel size. The copy no longer needs the GDI handle.
+                    Dim hBitmap As IntPtr = iconBitmap.GetHbitmap()
+                    returnVal = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap,
                                                                       IntPtr.Zero, Int32Rect.Empty,
                                                                       System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+                    DeleteObject(hBitmap)
                 End If
             End If
             Return returnVal
+        End Function
+
+        <System.Runtime.InteropServices.DllImport("gdi32.dll")>
+        Private Shared Function DeleteObject(hObject As IntPtr) As Boolean
         End Function
 
         Public Function ConvertBack(value As Object, targetType As Type, parameter As Object,
