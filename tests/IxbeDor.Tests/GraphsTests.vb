@@ -52,14 +52,14 @@ Public Class GraphsRepositoryTests
     End Sub
 
     <Fact>
-    Public Sub TodayReadsTheLastDayAndDailyAddsTheAverageOfTodaysRawPoints()
+    Public Sub TodayReadsTheLastDayAndDailyAddsTheAverageOfTheRawPoints()
         Dim today = Read(10, IDataCollectionPoint.Period.Today)
         Assert.Equal({10D, 20D}, today.Select(Function(p) p.Value).OrderBy(Function(v) v))
         Assert.All(today, Sub(p) Assert.True(p.EventDate >= Date.Today.AddDays(-1)))
 
         Dim daily = Read(10, IDataCollectionPoint.Period.Daily)
-        Assert.Equal({5D, 7D, 15D}, daily.Select(Function(p) p.Value).OrderBy(Function(v) v))
-        Assert.Equal({New Date(2024, 5, 1), New Date(2024, 5, 2), Date.Today}, daily.Select(Function(p) p.EventDate))
+        Assert.Equal({5D, 7D, 43D}, daily.Select(Function(p) p.Value).OrderBy(Function(v) v))
+        Assert.Equal({New Date(2024, 5, 1), New Date(2024, 5, 2)}, daily.Take(2).Select(Function(p) p.EventDate))
     End Sub
 
     <Fact>

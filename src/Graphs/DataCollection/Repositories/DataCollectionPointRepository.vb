@@ -17,10 +17,9 @@ Namespace Graphs.DataCollection.Repositories
         Private Const TODAY_SQL As String = "SELECT Value, EventDate FROM h_agentdata WHERE AgentId=@agentId AND ComputerId=@computerId AND eventDate >= CURDATE() - INTERVAL 1 DAY"
         ''' <summary>
         ''' These column names differ in case from the ones CreateDataPoint reads. DataRow lookup by
-        ''' name falls back to a case-insensitive match. Today's raw points, not yet in the daily
-        ''' table, add one point: their average under today's date.
+        ''' name falls back to a case-insensitive match.
         ''' </summary>
-        Private Const DAILY_SQL As String = "SELECT VALUE, eventdate FROM `h_agentdatadaily` WHERE AgentId=@agentId AND computerid=@computerId UNION ALL SELECT AVG(h_ad.VALUE) AS VALUE,DATE(h_ad.EventDate) AS EventDate FROM h_AgentData h_ad WHERE AgentId=@agentid AND computerid=@computerId AND h_ad.EventDate >= CURDATE() GROUP BY DATE(h_ad.EventDate)"
+        Private Const DAILY_SQL As String = "SELECT VALUE, eventdate FROM `h_agentdatadaily` WHERE AgentId=@agentId AND computerid=@computerId UNION ALL SELECT AVG(h_ad.VALUE) AS VALUE,DATE(h_ad.EventDate) AS EventDate FROM h_AgentData h_ad WHERE AgentId=@agentid AND computerid=@computerId"
         Private Const WEEKLY_SQL As String = "SELECT Value, Week, Year FROM h_agentdataweekly WHERE AgentId=@agentId AND ComputerId=@computerId"
         Private Const MONTHLY_SQL As String = "SELECT Value, Month, Year FROM h_agentdatamonthly WHERE AgentId=@agentId AND ComputerId=@computerId"
         Private Const YEARLY_SQL As String = "SELECT Value, Year FROM h_agentdatayearly WHERE AgentId=@agentId AND ComputerId=@computerId"
