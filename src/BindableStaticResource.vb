@@ -22,25 +22,41 @@ Public Class BindableStaticResource
     End Sub
 
     ''' <summary>
-    ''' The attached property exists only so a throwaway element can host the binding and
-    ''' hand back its value.
+    ''' The attached property exists only so the target itself can host the binding and hand back
+    ''' its value.
     ''' </summary>
     Private Shared ReadOnly DummyProperty As DependencyProperty = DependencyProperty.RegisterAttached("Dummy", GetType(Object), GetType(DependencyObject), New UIPropertyMetadata(Nothing))
     ''' <summary>
-    ''' The binding is evaluated once, when the markup is loaded. Its value at that moment becomes
-    ''' the resource key, so later changes to the bound property do not change which resource is
-    ''' looked up.
+    ''' The binding is evaluated once it has a value: when the markup is loaded, or else when the
+    ''' target is loaded. Its value at that moment becomes the resource key, so later changes to the
+    ''' bound property do not change which resource is looked up.
     ''' </summary>
     Public Overrides Function ProvideValue(ByVal serviceProvider As System.IServiceProvider) As Object
         ' Inside a template the target is a placeholder, not an element: returning the extension
         ' itself makes WPF call again for each element the template builds.
-        Dim targetObject As FrameworkElement = TryCast(DirectCast(serviceProvider.GetService(GetType(IProvideValueTarget)), IProvideValueTarget).TargetObject, FrameworkElement)
+        Dim target As IProvideValueTarget = DirectCast(serviceProvider.GetService(GetType(IProvideValueTarget)), IProvideValueTarget)
+        Dim targetObject As FrameworkElement = TryCast(target.TargetObject, FrameworkElement)
         If targetObject Is Nothing Then Return Me
         ' The binding itself is left unchanged (it may name its own source or be in use already);
-        ' a binding without a source reads the target's DataContext through the throwaway element.
-        Dim dummyObject As New FrameworkElement() With {.DataContext = targetObject.DataContext}
-        BindingOperations.SetBinding(dummyObject, DummyProperty, Me.Binding)
-        Me.ResourceKey = dummyObject.GetValue(DummyProperty)
+        ' hosted on the target, it reads the target's DataContext and finds the target's ancestors.
+        BindingOperations.SetBinding(targetObject, DummyProperty, Me.Binding)
+        Dim key As Object = targetObject.GetValue(DummyProperty)
+        If key Is Nothing Then
+            ' While the markup loads the target has no ancestors yet: the resource is looked up once
+            ' the target is loaded and the binding gives a key.
+            Dim targetProperty As DependencyProperty = TryCast(target.TargetProperty, DependencyProperty)
+            Dim onLoaded As RoutedEventHandler = Nothing
+            onLoaded = Sub()
+                           BindingOperations.SetBinding(targetObject, DummyProperty, Me.Binding)
+                           Dim loadedKey As Object = targetObject.GetValue(DummyProperty)
+                           If loadedKey Is Nothing OrElse targetProperty Is Nothing Then Return
+                           RemoveHandler targetObject.Loaded, onLoaded
+                           targetObject.SetResourceReference(targetProperty, loadedKey)
+                       End Sub
+            AddHandler targetObject.Loaded, onLoaded
+            Return DependencyProperty.UnsetValue
+        End If
+        Me.ResourceKey = key
         Return MyBase.ProvideValue(serviceProvider)
     End Function
 End Class
