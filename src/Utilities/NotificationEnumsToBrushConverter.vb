@@ -13,19 +13,19 @@ Namespace Utilities
 
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object _
             Implements IValueConverter.Convert
-            Dim returnVal As Object
-            Dim ids As NotificationMessageGrade = CType(value, NotificationMessageGrade)
-            Select Case ids
+            Dim brush As Object
+            Dim grade As NotificationMessageGrade = CType(value, NotificationMessageGrade)
+            Select Case grade
                 Case NotificationMessageGrade.Error
-                    returnVal = New SolidColorBrush(Colors.Red)
+                    brush = New SolidColorBrush(Colors.Red)
                 Case NotificationMessageGrade.Warning
-                    returnVal = New SolidColorBrush(Colors.Blue)
+                    brush = New SolidColorBrush(Colors.Blue)
                 Case NotificationMessageGrade.Ok
-                    returnVal = New SolidColorBrush(Colors.Green)
+                    brush = New SolidColorBrush(Colors.Green)
                 Case Else
-                    returnVal = New SolidColorBrush(Colors.Gray)
+                    brush = New SolidColorBrush(Colors.Gray)
             End Select
-            Return returnVal
+            Return brush
         End Function
 
         ''' <summary>
