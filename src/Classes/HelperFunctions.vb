@@ -79,8 +79,7 @@ Public NotInheritable Class HelperFunctions
 
         Dim parent As T = item
         Do
-            Dim tmp = parent
-            parent = TryFindParent(Of T)(tmp, False)
+            parent = TryFindParent(Of T)(parent, False)
             If parent IsNot Nothing Then
                 lineage.Add(parent)
             End If

@@ -11,8 +11,7 @@ Namespace Converters
         ''' </summary>
         Public Function Convert(value As Object, targetType As Type, parameter As Object,
                                 culture As CultureInfo) As Object Implements IValueConverter.Convert
-            Dim IsChecked As Boolean = CType(value, DataTileState) = DataTileState.Maximized
-            Return IsChecked
+            Return CType(value, DataTileState) = DataTileState.Maximized
         End Function
 
         ''' <summary>
