@@ -63,7 +63,7 @@ Namespace Converters
                     ' infinity.
                     Dim OwningParent = Window.GetWindow(parentMenu.PlacementTarget)
                     If OwningParent IsNot Nothing Then
-                        Return OwningParent.ActualHeight * 0.75R
+                        Return OwningParent.ActualHeight * UIConstant_ContextMenuMaxHeightRatio
                     End If
                 Else
                     ' Also reached when MaxHeight is infinite but there is no placement target, in

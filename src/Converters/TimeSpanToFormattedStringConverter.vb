@@ -12,7 +12,7 @@ Namespace Converters
         Public Function Convert(value As Object, targetType As Type, parameter As Object,
                                 culture As CultureInfo) As Object Implements IValueConverter.Convert
             If value Is Nothing OrElse TypeOf value IsNot TimeSpan Then
-                Return "--"
+                Return DefaultDisplayString
             ElseIf parameter IsNot Nothing Then
                 Return CType(value, TimeSpan).ToString(parameter.ToString)
             Else
