@@ -14,12 +14,12 @@ Public Class GridControlRowSelectionBehavior
     Inherits Behavior(Of GridControl)
     Protected Overrides Sub OnAttached()
         MyBase.OnAttached()
-        AddHandler DirectCast(Me.AssociatedObject, FrameworkElement).Loaded, AddressOf Loaded_Handler
+        AddHandler Me.AssociatedObject.Loaded, AddressOf Loaded_Handler
     End Sub
 
     Protected Overrides Sub OnDetaching()
         MyBase.OnDetaching()
-        RemoveHandler DirectCast(Me.AssociatedObject, FrameworkElement).Loaded, AddressOf Loaded_Handler
+        RemoveHandler Me.AssociatedObject.Loaded, AddressOf Loaded_Handler
     End Sub
 
     Private Sub Loaded_Handler(sender As Object, e As EventArgs)

@@ -38,8 +38,6 @@ Public Class SummaryItemBehavior
 
 			Next
 		End If
-
-		Exit Sub
 	End Sub
 
 #End Region 'Methods
