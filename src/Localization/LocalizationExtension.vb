@@ -98,7 +98,7 @@ Namespace Localization
         ''' The extension is not a DependencyObject itself, so this instance exists only to query
         ''' design mode.
         ''' </summary>
-        Private _syncRoot As New DependencyObject()
+        Private _designModeProbe As New DependencyObject()
 
         ''' <summary>
         ''' Shared by all instances and fetched on the first read. Each instance that captures a
@@ -116,7 +116,7 @@ Namespace Localization
         End Property
 
         Private Function IsInDesignMode() As Boolean
-            Return DesignerProperties.GetIsInDesignMode(_syncRoot)
+            Return DesignerProperties.GetIsInDesignMode(_designModeProbe)
         End Function
 
         Protected targetObject As DependencyObject
