@@ -30,7 +30,6 @@ Public Class ComboBoxDialogViewModel
         End Set
     End Property
 
-
     Public Property ItemsSource As IEnumerable(Of Object)
         Get
             Return Me._itemsSource

@@ -6,7 +6,6 @@ Imports System.ComponentModel
 Public MustInherit Class ViewModelBase
     Implements INotifyPropertyChanged
 
-
     Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
     ''' <summary>

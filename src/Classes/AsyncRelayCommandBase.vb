@@ -58,7 +58,6 @@ Namespace Classes
         End Property
     End Class
 
-
     ''' <summary>
     ''' Only one run is allowed at a time. The token passed to the delegate belongs to the inner
     ''' cancel command.
@@ -69,7 +68,6 @@ Namespace Classes
         Private ReadOnly _command As Func(Of Threading.CancellationToken, Task(Of TResult))
         Private ReadOnly _cancelCommand As CancelAsyncCommand
         Private _execution As NotifyTaskCompletion(Of TResult)
-
 
         Public Sub New(command As Func(Of System.Threading.CancellationToken, Task(Of TResult)))
             _command = command
@@ -153,7 +151,6 @@ Namespace Classes
             ''' rather than through this event.
             ''' </summary>
             Public Event CanExecuteChanged(obj As Object, e As EventArgs) Implements ICommand.CanExecuteChanged
-
 
             Public Sub Execute(parameter As Object) Implements ICommand.Execute
                 _cts.Cancel()

@@ -28,7 +28,6 @@ Namespace Classes
             End Get
         End Property
 
-
         Public MustOverride Sub Execute(parameter As Object) Implements System.Windows.Input.ICommand.Execute
         Public MustOverride Function CanExecute(parameter As Object) As Boolean Implements System.Windows.Input.ICommand.CanExecute
 

@@ -779,7 +779,6 @@ Public Module Constants
         <DisplayText("Legacy Plugin")> LegacyPlugin = 101
     End Enum
 
-
 #End Region
 
 #Region " Icons "
@@ -1124,7 +1123,6 @@ Public Module Constants
         Icon_Workspace_Shield = 10011
         Icon_Workspace_USB = 10012
     End Enum
-
 
 #End Region
 

@@ -25,7 +25,6 @@ Public Class ContextMenuItem
     Private _selectionMode As IContextMenuItem.SubItemSelectionMode
 #End Region
 
-
     ''' <summary>
     ''' The header is the only required argument. Separators pass Nothing for it.
     ''' </summary>
@@ -133,7 +132,6 @@ Public Class ContextMenuItem
     End Sub
 #End Region
 #End Region
-
 
 End Class
 End Namespace

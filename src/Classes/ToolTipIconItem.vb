@@ -27,5 +27,4 @@ Namespace Classes
         End Property
     End Class
 
-
 End Namespace

@@ -58,7 +58,6 @@ Namespace Converters
             Throw New NotImplementedException()
         End Function
 
-
     End Class
 
 End Namespace

@@ -240,5 +240,4 @@ Namespace Localization
         End Sub
     End Class
 
-
 End Namespace

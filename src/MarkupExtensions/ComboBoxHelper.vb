@@ -30,7 +30,6 @@ Namespace MarkupExtensions
 
             If combo IsNot Nothing Then
 
-
                 Dim binding As Binding =
                 BindingOperations.GetBinding(combo, Selector.SelectedItemProperty)
                 ' Replacing the items can clear SelectedItem. Without the binding, that Nothing is

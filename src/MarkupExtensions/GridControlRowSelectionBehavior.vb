@@ -32,5 +32,4 @@ Public Class GridControlRowSelectionBehavior
     End Sub
 End Class
 
-
 End Namespace

@@ -1,7 +1,6 @@
 Imports System.Collections.Generic
 Imports System.Windows
 
-
 Namespace MarkupExtensions
     Public Class UIElementFocusManager
 

@@ -29,7 +29,6 @@ Namespace MarkupExtensions
             SetBinding(VisibilityProperty, binding)
         End Sub
 
-
         Protected Overrides ReadOnly Property VisualChildrenCount As Integer
             Get
                 ' The presenter is the only child, so GetVisualChild ignores the index.
