@@ -18,9 +18,9 @@ Public NotInheritable Class ContextMenuHelper
     ''' </summary>
     Public Shared Function Sanitize(items As IEnumerable(Of IContextMenuItem)) As IEnumerable(Of IContextMenuItem)
 
-        Dim retItems As New List(Of IContextMenuItem)
+        Dim sanitizedItems As New List(Of IContextMenuItem)
         If items Is Nothing Then
-            Return retItems
+            Return sanitizedItems
         End If
 
         For Each item In items
@@ -32,21 +32,21 @@ Public NotInheritable Class ContextMenuHelper
 
                 ' A submenu whose children were all filtered out is dropped entirely.
                 If clonedItem.Children.Count > 0 Then
-                    retItems.Add(clonedItem)
+                    sanitizedItems.Add(clonedItem)
                 End If
             Else
                 ' Item has no children (or collection is empty which is odd).
                 If ContextMenuHelper.MayExecute(item) Then
                     ' Item may execute, add it itself to the return list.
-                    retItems.Add(item)
+                    sanitizedItems.Add(item)
                 ElseIf TypeOf item Is IContextMenuHeader OrElse TypeOf item Is IContextMenuSeparator Then
                     ' This is the same instance, not a copy, so disposing the sanitized list also
                     ' disposes this item in the source menu.
-                    retItems.Add(item)
+                    sanitizedItems.Add(item)
                 ElseIf item.Command Is Nothing AndAlso item.Children IsNot Nothing AndAlso item.Children.Count = 0 Then
                     ' When Children is Nothing this branch does not match, so a command-less item
                     ' with no collection is dropped.
-                    retItems.Add(item)
+                    sanitizedItems.Add(item)
                 End If
 
             End If
@@ -54,19 +54,19 @@ Public NotInheritable Class ContextMenuHelper
 
         ' This has to run after filtering, because removed commands can leave separators next to
         ' each other.
-        ContextMenuHelper.RemoveDuplicateSeparators(retItems)
+        ContextMenuHelper.RemoveDuplicateSeparators(sanitizedItems)
 
         ' Now, two duplicate separators that should never be next to each other are both gone, so
         ' now if there is a lingering separator at the beginning or end, clear it.
-        If retItems.Count > 0 AndAlso TypeOf retItems.First() Is IContextMenuSeparator Then
-            retItems.RemoveAt(0)
+        If sanitizedItems.Count > 0 AndAlso TypeOf sanitizedItems.First() Is IContextMenuSeparator Then
+            sanitizedItems.RemoveAt(0)
         End If
 
-        If retItems.Count > 0 AndAlso TypeOf retItems.Last() Is IContextMenuSeparator Then
-            retItems.RemoveAt(retItems.Count - 1)
+        If sanitizedItems.Count > 0 AndAlso TypeOf sanitizedItems.Last() Is IContextMenuSeparator Then
+            sanitizedItems.RemoveAt(sanitizedItems.Count - 1)
         End If
 
-        Return retItems
+        Return sanitizedItems
 
     End Function
 

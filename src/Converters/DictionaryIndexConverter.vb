@@ -21,16 +21,16 @@ Namespace Converters
         ''' </summary>
         Public Function Convert(ByVal value As Object, ByVal targetType As System.Type, ByVal parameter As Object, ByVal culture As System.Globalization.CultureInfo) As Object Implements IValueConverter.Convert
             If value IsNot Nothing Then
-                Dim tmpDictionary As IDictionary(Of String, String)
+                Dim dictionary As IDictionary(Of String, String)
                 Dim index As Integer
-                tmpDictionary = TryCast(value, IDictionary(Of String, String))
-                If tmpDictionary IsNot Nothing AndAlso Integer.TryParse(parameter.ToString, index) Then
+                dictionary = TryCast(value, IDictionary(Of String, String))
+                If dictionary IsNot Nothing AndAlso Integer.TryParse(parameter.ToString, index) Then
                     If Mode = IndexMode.Key Then
                         ' The index counts positions in the dictionary's enumeration order, e.g.
                         ' "0" picks the first entry.
-                        Return tmpDictionary.Keys(index)
+                        Return dictionary.Keys(index)
                     Else
-                        Return tmpDictionary.Values(index)
+                        Return dictionary.Values(index)
                     End If
                 End If
             End If
