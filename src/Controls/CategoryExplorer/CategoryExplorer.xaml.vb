@@ -159,10 +159,10 @@ Namespace Controls.CategoryExplorer
         Private Sub CategoryExplorer_Loaded(sender As Object, e As RoutedEventArgs)
             Dim cat As ICategory
             ' The new-item markers are propagated up from the items to each category.
-            For Each cat In CType(TopCategoriesList.ItemsSource, IEnumerable)
+            For Each cat In TopCategoriesList.ItemsSource
                 ToggleNew(cat)
             Next
-            For Each cat In CType(BottomCategoriesList.ItemsSource, IEnumerable)
+            For Each cat In BottomCategoriesList.ItemsSource
                 ToggleNew(cat)
             Next
             For Each template As EmptyTemplate In EmptyTemplates
@@ -261,13 +261,13 @@ Namespace Controls.CategoryExplorer
         Private _isDragging As Boolean = False
 
         Private Sub TreeViewItem_MouseMove(sender As Object, e As MouseEventArgs)
-            Dim item As TreeView = HelperFunctions.TryFindParent(Of TreeView)(CType(sender, TreeViewItem), True)
+            Dim treeView As TreeView = HelperFunctions.TryFindParent(Of TreeView)(CType(sender, TreeViewItem), True)
 
             ' The data dragged is the tree's selected item, which need not be the row under the
             ' cursor.
-            If SelectedCategory.AllowItemReordering AndAlso item.SelectedItem IsNot Nothing AndAlso Not _isDragging AndAlso e.LeftButton = MouseButtonState.Pressed Then
+            If SelectedCategory.AllowItemReordering AndAlso treeView.SelectedItem IsNot Nothing AndAlso Not _isDragging AndAlso e.LeftButton = MouseButtonState.Pressed Then
                 _isDragging = True
-                DragDrop.DoDragDrop(item, item.SelectedItem, DragDropEffects.Move)
+                DragDrop.DoDragDrop(treeView, treeView.SelectedItem, DragDropEffects.Move)
                 _isDragging = False
             End If
         End Sub
@@ -328,7 +328,7 @@ Namespace Controls.CategoryExplorer
 
         Private Sub RowItem_PreviewKeyDown(sender As Object, e As KeyEventArgs)
             ' Enter and Right act like a click on the row.
-            If e.Key = Key.Enter OrElse e.Key = Key.Enter OrElse e.Key = Key.Right Then
+            If e.Key = Key.Enter OrElse e.Key = Key.Right Then
                 If TypeOf sender Is ToggleButton Then
                     Dim toggle = CType(sender, ToggleButton)
                     Keyboard.ClearFocus()
