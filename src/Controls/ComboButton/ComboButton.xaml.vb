@@ -94,7 +94,7 @@ Partial Public Class ComboButton
                 ' the button's bottom, moved down further by DropdownVerticalOffset. A 24-pixel
                 ' button opens it 24 pixels below its top-left corner when that offset is 0.
                 Dim menu As New ContextMenu() With { _
-                        .ItemsSource = CType(ContextMenuHelper.Sanitize(ViewModel.Children), IEnumerable), _
+                        .ItemsSource = ContextMenuHelper.Sanitize(ViewModel.Children), _
                         .PlacementTarget = Me, _
                         .Placement = Primitives.PlacementMode.Relative, _
                         .HorizontalOffset = 0.0, _

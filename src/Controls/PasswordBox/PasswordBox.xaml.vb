@@ -38,7 +38,7 @@ Partial Public Class PasswordBoxControl : Inherits UserControl
             ' there and coming back leaves the caret where it is; a Nothing value leaves its content
             ' as it is.
             If TypeOf e.NewValue Is String AndAlso p.PasswordBox.Password <> DirectCast(e.NewValue, String) Then
-                DirectCast(p, PasswordBoxControl).PasswordBox.Password = DirectCast(e.NewValue, String)
+                p.PasswordBox.Password = DirectCast(e.NewValue, String)
             End If
     End Sub
 
