@@ -104,7 +104,7 @@ Partial Public Class ComboButton
                 ' The horizontal offset setting applies only to BottomRight. BottomLeft stays
                 ' aligned with the left edge.
                 If DropdownPlacement = Enums.DropdownPlacement.BottomRight Then
-                    menu.HorizontalOffset = -162.0 + ActualWidth + Me.DropdownHorizontalOffset
+                    menu.HorizontalOffset = -UIConstant_ContextMenuMinWidth + ActualWidth + Me.DropdownHorizontalOffset
                 End If
 
                 ' Closing by any means, including a click elsewhere, resets _isMenuOpen through

@@ -78,7 +78,7 @@ Public Class MenuIconButton
         If DropdownPlacement = Enums.DropdownPlacement.BottomRight Then
             ' Example: ActualWidth 40 and DropdownHorizontalOffset 0 give HorizontalOffset -122,
             ' moving the menu to the left.
-            newMenu.HorizontalOffset = -162 + Me.ActualWidth + DropdownHorizontalOffset
+            newMenu.HorizontalOffset = -UIConstant_ContextMenuMinWidth + Me.ActualWidth + DropdownHorizontalOffset
         End If
 
         ' Closing by any means, a chosen item or a click elsewhere included, clears the state.
