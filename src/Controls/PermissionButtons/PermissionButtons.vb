@@ -5,15 +5,10 @@ Imports System.Windows.Data
 Imports DevExpress.Xpf.Bars
 Imports DevExpress.Xpf.Core
 
-#Region "Imports"
-
-
 Imports IxbeDor.Controls.PermissionButtons.Classes
 Imports IxbeDor.Controls.PermissionButtons.Interfaces
 Imports System.Windows
 Imports IxbeDor.Interfaces
-
-#End Region
 
 Namespace Controls.PermissionButtons
 
@@ -43,14 +38,14 @@ Namespace Controls.PermissionButtons
 		''' hooked and Visibility is coerced.
 		''' </summary>
 		Shared Sub New()
-			Dim pmBase As FrameworkPropertyMetadata
+			Dim metadata As FrameworkPropertyMetadata
 		
-			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
-			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionButton), metadata)
 			
-			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
-			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
-			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                         AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionButton), metadata)
 		End Sub
 
 		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
@@ -80,14 +75,14 @@ Namespace Controls.PermissionButtons
 		''' Same metadata overrides as PermissionButton, registered for the toggle type.
 		''' </summary>
 		Shared Sub New()
-			Dim pmBase As FrameworkPropertyMetadata
+			Dim metadata As FrameworkPropertyMetadata
 		
-			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
-			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionToggleButton), metadata)
 			
-			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
-			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
-			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                         AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionToggleButton), metadata)
 		End Sub
 
 		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
