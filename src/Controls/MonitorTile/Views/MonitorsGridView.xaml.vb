@@ -1,8 +1,8 @@
-Namespace Controls.MonitorTile
+Namespace Controls.MonitorTile.Views
     ''' <summary>
     ''' Code-behind for the XAML view; it holds no logic of its own.
     ''' </summary>
-    Public Class ViewsMonitorsGridView
+    Public Class MonitorsGridView
 
     End Class
 End Namespace
