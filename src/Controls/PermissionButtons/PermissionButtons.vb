@@ -1,19 +1,13 @@
 Imports System.Windows.Controls
 Imports System.Windows.Controls.Primitives
-Imports System.Windows.Data
 
 Imports DevExpress.Xpf.Bars
 Imports DevExpress.Xpf.Core
-
-#Region "Imports"
-
 
 Imports IxbeDor.Controls.PermissionButtons.Classes
 Imports IxbeDor.Controls.PermissionButtons.Interfaces
 Imports System.Windows
 Imports IxbeDor.Interfaces
-
-#End Region
 
 Namespace Controls.PermissionButtons
 
@@ -43,14 +37,14 @@ Namespace Controls.PermissionButtons
 		''' hooked and Visibility is coerced.
 		''' </summary>
 		Shared Sub New()
-			Dim pmBase As FrameworkPropertyMetadata
+			Dim metadata As FrameworkPropertyMetadata
 		
-			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
-			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionButton), metadata)
 			
-			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
-			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
-			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                         AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionButton), metadata)
 		End Sub
 
 		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
@@ -80,14 +74,14 @@ Namespace Controls.PermissionButtons
 		''' Same metadata overrides as PermissionButton, registered for the toggle type.
 		''' </summary>
 		Shared Sub New()
-			Dim pmBase As FrameworkPropertyMetadata
+			Dim metadata As FrameworkPropertyMetadata
 		
-			pmBase = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
-			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(Nothing, AddressOf PermissionButtonHelpers.OnCommandChanged)
+			ButtonBase.CommandProperty.OverrideMetadata(GetType(PermissionToggleButton), metadata)
 			
-			pmBase = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
-			                                       AddressOf PermissionButtonHelpers.CoerceVisibility)
-			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionToggleButton), pmBase)
+			metadata = New FrameworkPropertyMetadata(AddressOf PermissionButtonHelpers.OnVisibilityChanged,
+			                                         AddressOf PermissionButtonHelpers.CoerceVisibility)
+			UIElement.VisibilityProperty.OverrideMetadata(GetType(PermissionToggleButton), metadata)
 		End Sub
 
 		Public Sub OnCanExecuteChanged(sender As Object, e As EventArgs) Implements IPermissionButtonBase.OnCanExecuteChanged
@@ -196,41 +190,6 @@ Namespace Controls.PermissionButtons.Classes
 			End If
 		End Sub
 
-	End Class
-
-End Namespace
-
-Namespace Controls.Radio.Converters
-
-	''' <summary>
-	''' Shows the item's Value, falling back to Key when Value is Nothing. A Nothing item gives an
-	''' empty string.
-	''' </summary>
-	Friend Class RadioItemConverter
-		Implements IValueConverter
-
-		Public Function Convert(ByVal value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.Convert
-			Dim item As RadioItem
-
-			item = CType(value, RadioItem)
-
-			If value Is Nothing Then
-				Return (String.Empty)
-			Else
-				If item.Value Is Nothing Then
-					Return (item.Key)
-				Else
-					Return (item.Value)
-				End If
-			End If
-		End Function
-
-		''' <summary>
-		''' One-way only: ConvertBack throws, so bindings using this converter must not write back.
-		''' </summary>
-		Public Function ConvertBack(ByVal value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.ConvertBack
-			Throw New NotImplementedException
-		End Function
 	End Class
 
 End Namespace
