@@ -28,14 +28,14 @@ Namespace Controls.GridControl.Classes
 
         Private Shared Sub OnDependencyPropertyChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
             If e.[Property] Is HighlightForegroundProperty Then
-                Dim _this = TryCast(dp, TextEditSettings)
-                If _this IsNot Nothing Then
-                    Dim Style = (CType(_this.StyleSettings, DevExpress.Xpf.Editors.TextEditStyleSettings))
+                Dim settings = TryCast(dp, TextEditSettings)
+                If settings IsNot Nothing Then
+                    Dim Style = (CType(settings.StyleSettings, DevExpress.Xpf.Editors.TextEditStyleSettings))
                     Dim newValue As SolidColorBrush = e.NewValue
                     ' Each change replaces StyleSettings with a new
                     ' Overrides.TextEditStyleSettings, discarding any style settings set before.
                     ' Highlighted text is also given medium font weight.
-                    _this.StyleSettings = New [Overrides].TextEditStyleSettings With {.HighlightedTextForeground = newValue, .HighlightedFontWeight = FontWeights.Medium}
+                    settings.StyleSettings = New [Overrides].TextEditStyleSettings With {.HighlightedTextForeground = newValue, .HighlightedFontWeight = FontWeights.Medium}
                 End If
             End If
         End Sub

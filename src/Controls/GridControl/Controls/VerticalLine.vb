@@ -36,14 +36,14 @@ Namespace Controls.GridControl.Controls
         End Property
 
         Private Shared Sub OnDependencyPropertyChanged(dp As DependencyObject, e As DependencyPropertyChangedEventArgs)
-            Dim _this = DirectCast(dp, VerticalLine)
+            Dim lineControl = DirectCast(dp, VerticalLine)
             ' Changes made before Loaded are not lost, because the adorner is created with the
             ' current property values.
-            If _this._lineAdorner Is Nothing Then Return
+            If lineControl._lineAdorner Is Nothing Then Return
             If e.Property Is LineThicknessProperty Then
-                _this._lineAdorner.LineThickness = DirectCast(e.NewValue, Double)
+                lineControl._lineAdorner.LineThickness = DirectCast(e.NewValue, Double)
             ElseIf e.Property Is LineColorProperty Then
-                _this._lineAdorner.LineColor = e.NewValue
+                lineControl._lineAdorner.LineColor = e.NewValue
             End If
         End Sub
 

@@ -41,14 +41,14 @@ Namespace Controls.GridControl.Controls
         End Property
 
         Protected Overrides Sub OnRender(ByVal drawingContext As System.Windows.Media.DrawingContext)
-            Dim _adorned = TryCast(AdornedElement, FrameworkElement)
+            Dim adorned = TryCast(AdornedElement, FrameworkElement)
 
-            If _adorned IsNot Nothing Then
+            If adorned IsNot Nothing Then
                 Dim pen = New System.Windows.Media.Pen(LineColor, LineThickness)
                 ' x is ActualWidth - 1, so on an element 200 wide the line sits at x = 199. It
                 ' runs from y = 0 to ActualHeight + 1.
-                Dim p1 = New System.Windows.Point(_adorned.ActualWidth - 1, 0)
-                Dim p2 = New System.Windows.Point(_adorned.ActualWidth - 1, _adorned.ActualHeight + 1)
+                Dim p1 = New System.Windows.Point(adorned.ActualWidth - 1, 0)
+                Dim p2 = New System.Windows.Point(adorned.ActualWidth - 1, adorned.ActualHeight + 1)
                 drawingContext.DrawLine(pen, p1, p2)
             End If
 

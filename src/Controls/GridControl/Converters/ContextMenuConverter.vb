@@ -12,7 +12,7 @@ Namespace Controls.GridControl.Converters
             Dim itemCollection = TryCast(value, IEnumerable(Of IContextMenuItem))
             ' Anything that is not an IEnumerable(Of IContextMenuItem), including Nothing, yields
             ' an empty ContextMenu rather than no menu. A new menu is built on every conversion.
-            Return New ContextMenu() With {.ItemsSource = If(itemCollection IsNot Nothing, itemCollection, Nothing)}
+            Return New ContextMenu() With {.ItemsSource = itemCollection}
         End Function
 
         Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IValueConverter.ConvertBack

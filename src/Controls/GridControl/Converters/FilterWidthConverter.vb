@@ -12,21 +12,21 @@ Namespace Controls.GridControl.Converters
         ''' result can be negative.
         ''' </summary>
         Public Function Convert(values() As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object Implements IMultiValueConverter.Convert
-            Dim returnVal As Double
+            Dim remainingWidth As Double
 
             ' values(0) must be a boxed Double, values(1) a ColumnDefinitionCollection and
             ' values(2) a CheckBox.
-            returnVal = DirectCast(values(0), Double)
+            remainingWidth = DirectCast(values(0), Double)
             Dim columns = CType(values(1), ColumnDefinitionCollection)
             Dim checkBox = CType(values(2), CheckBox)
-            returnVal -= checkBox.ActualWidth
+            remainingWidth -= checkBox.ActualWidth
 
             For Each item In columns
                 If item.Width.IsAbsolute Then
-                    returnVal -= item.Width.Value
+                    remainingWidth -= item.Width.Value
                 End If
             Next
-            Return returnVal
+            Return remainingWidth
         End Function
 
         Public Function ConvertBack(value As Object, targetTypes() As Type, parameter As Object, culture As CultureInfo) As Object() Implements IMultiValueConverter.ConvertBack

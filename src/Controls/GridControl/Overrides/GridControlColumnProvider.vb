@@ -72,11 +72,11 @@ Class GridControlColumnProvider
 
     Private Sub UpdateGridFilterNew(Optional ByVal force As Boolean = False)
         If DataControlBase Is Nothing Then Return
-        Dim criteria As Object = _oldFilterCriteriaInfo.GetValue(Me)
+        Dim oldCriteria As Object = _oldFilterCriteriaInfo.GetValue(Me)
         Dim newCriteria As Object = _filterCriteriaInfo.GetValue(Me)
         ' When neither old nor new criteria exist, the stored search text is synced from the
         ' search control instead of filtering.
-        If Not force AndAlso criteria Is Nothing AndAlso newCriteria Is Nothing Then
+        If Not force AndAlso oldCriteria Is Nothing AndAlso newCriteria Is Nothing Then
             ' The data control must be a DevExpress GridControl here. Otherwise TryCast yields
             ' Nothing before View is read.
             Dim searchControl As GridSearchControl = TryCast((TryCast(DataControlBase, DevExpress.Xpf.Grid.GridControl)).View.SearchControl, GridSearchControl)
