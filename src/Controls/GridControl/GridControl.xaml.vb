@@ -148,8 +148,7 @@ Public Class GridControl
         ' item, that is, when the first real row arrives.
         If e.NewItem Is Nothing OrElse
             TypeOf e.NewItem Is NotLoadedObject OrElse
-            Not TypeOf e.OldItem Is NotLoadedObject OrElse
-            e.NewItem Is Nothing Then Return
+            Not TypeOf e.OldItem Is NotLoadedObject Then Return
 
         If MainGridControl.SortInfo.Count > 0 Then
             MainTableView.FocusedRowHandle = 0

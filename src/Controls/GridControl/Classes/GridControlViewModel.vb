@@ -199,7 +199,7 @@ Namespace Controls.GridControl.Classes
 
             _guid = guid
             _columnMenuItems = columnMenuItems
-            _multiSelect = allowMultiSelect
+            _allowMultiSelect = allowMultiSelect
             _isSearchCollapsable = isSearchCollapsable
             _infiniteScrolling = infiniteScrolling
         End Sub
@@ -213,10 +213,10 @@ Namespace Controls.GridControl.Classes
         End Property
 
         Public MustOverride ReadOnly Property RefreshCommand As ICommand Implements IGridControlViewModel.RefreshCommand
-        Private _headerCommands As BindableCollection(Of IComboButtonViewModel) = New BindableCollection(Of IComboButtonViewModel)
+        Private _headerItems As BindableCollection(Of IComboButtonViewModel) = New BindableCollection(Of IComboButtonViewModel)
         Public Overridable ReadOnly Property HeaderItems As IBindableCollection(Of IComboButtonViewModel) Implements Interfaces.IGridControlViewModel.HeaderItems
             Get
-                Return _headerCommands
+                Return _headerItems
             End Get
         End Property
 
@@ -280,21 +280,21 @@ Namespace Controls.GridControl.Classes
             End Get
         End Property
 
-        Private _multiSelect As Boolean = True
+        Private _allowMultiSelect As Boolean = True
         Public ReadOnly Property AllowMultiSelect As Boolean Implements IGridControlViewModel.AllowMultiSelect
             Get
-                Return _multiSelect
+                Return _allowMultiSelect
             End Get
         End Property
 
-        Private _itemCount As Integer
+        Private _totalItemCount As Integer
 
         Public Overridable Property TotalItemCount As Integer Implements IGridControlViewModel.TotalItemCount
             Get
-                Return _itemCount
+                Return _totalItemCount
             End Get
             Set(value As Integer)
-                SetProperty(_itemCount, value, "TotalItemCount")
+                SetProperty(_totalItemCount, value, "TotalItemCount")
             End Set
         End Property
 
