@@ -16,11 +16,6 @@ Namespace Controls.SearchBox
     ''' </summary>
     Public Class SearchBox : Implements IDisposable
 
-#Region "Const"
-
-
-#End Region
-
 #Region "Private"
 
         ''' <summary>

@@ -36,11 +36,11 @@ Namespace Controls.SearchBox.Classes
         ''' <para/>
         ''' Clears the text and filters if it is configured to keep the text after enter.
         ''' </summary>
-        ''' <param name="sender">The sender.</param>
-        Private Shared Sub ClearTextAction(ByVal sender As Object)
+        ''' <param name="param">The param.</param>
+        Private Shared Sub ClearTextAction(ByVal param As Object)
             ' The parameter must be the SearchBox itself, because DirectCast throws for any other
             ' type.
-            Dim searchInstance As SearchBox = DirectCast(sender, SearchBox)
+            Dim searchInstance As SearchBox = DirectCast(param, SearchBox)
 
             If Not String.IsNullOrEmpty(searchInstance.Text) Then searchInstance.Clear()
             ' Runs after Clear, so the command gets whatever Text holds once the box is cleared.
