@@ -17,7 +17,7 @@ Namespace Controls.SearchMenu
 ''' </summary>
 Public Class SearchMenu : Inherits UserControl
 
-    Private _doNotDisplayWhenSearchedList As New List(Of ISearchable)
+    Private _displayedOnlyWhenSearchedList As New List(Of ISearchable)
     Private _clickDispatchCommand As ICommand = New RelayCommand(New Action(Of Object)(AddressOf ClickDispatchAction), Nothing, Nothing, False, Nothing)
     Private _focusTreeCommand As ICommand = New RelayCommand(New Action(Of Object)(AddressOf FocusTreeAction), Nothing, Nothing, False, Nothing)
 
@@ -232,7 +232,7 @@ Public Class SearchMenu : Inherits UserControl
             If SearchablesTree.ItemsSource Is Searchables Then Return 'already set
 
             If SearchablesTree.SelectedItem IsNot Nothing Then ClearSelection(Searchables)
-            For Each node In _doNotDisplayWhenSearchedList
+            For Each node In _displayedOnlyWhenSearchedList
                 If node.IsDisplayedOnlyWhenSearched Then
                     node.IsVisible = False
                 End If
@@ -248,9 +248,9 @@ Public Class SearchMenu : Inherits UserControl
             ' Otherwise, whenever the new filter is applied, scrollhost scrolls to top.  Doing this is a
             ' workaround to get the selection to not centralize on the selected child and instead un-scroll to the top.
             If filtered.Count > 0 Then
-                Dim sv = HelperFunctions.GetVisualChildren(Of ScrollViewer)(SearchablesTree)
-                If sv IsNot Nothing Then
-                    sv.FirstOrDefault?.ScrollToTop()
+                Dim scrollViewers = HelperFunctions.GetVisualChildren(Of ScrollViewer)(SearchablesTree)
+                If scrollViewers IsNot Nothing Then
+                    scrollViewers.FirstOrDefault?.ScrollToTop()
                 End If
             End If
         End If
@@ -323,7 +323,7 @@ Public Class SearchMenu : Inherits UserControl
         For Each searchable As ISearchable In nodes
 
             ' Add to collection that tracks nodes that should not be shown if a search filter is not applied
-            If searchable.IsDisplayedOnlyWhenSearched AndAlso Not _doNotDisplayWhenSearchedList.Contains(searchable) Then _doNotDisplayWhenSearchedList.Add(searchable)
+            If searchable.IsDisplayedOnlyWhenSearched AndAlso Not _displayedOnlyWhenSearchedList.Contains(searchable) Then _displayedOnlyWhenSearchedList.Add(searchable)
 
             ' First check search item by display menu (ie group, sub group, hierarchical reference)
             ' Display the top level item. Because if children match and the parent did not, they got added under the filtered parents. Also it could have been expanded already by the user.
