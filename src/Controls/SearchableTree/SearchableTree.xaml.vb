@@ -135,8 +135,8 @@ Public Class SearchableTree
 #Region "Command Property Implementation(s)"
     Public ReadOnly Property CreateNewCommand As IPermissionCommand = New RelayCommand(AddressOf CreateNewAction)
 
-    Private Sub CreateNewAction(sender As Object)
-        Dim itemToCreate As ISearchableTreeItem = sender
+    Private Sub CreateNewAction(param As Object)
+        Dim itemToCreate As ISearchableTreeItem = param
         itemToCreate.IsExpanded = True
         ' The Int32.MinValue key marks a placeholder that the view model has not created yet.
         ' Cancel and commit both check this key. The placeholder goes in at index 0, which is
@@ -167,8 +167,8 @@ Public Class SearchableTree
 
     Public ReadOnly Property CancelTreeItemHeaderChangesCommand As ICommand = New RelayCommand(AddressOf CancelTreeItemHeaderChangesAction)
 
-    Private Sub CancelTreeItemHeaderChangesAction(sender As Object)
-        Dim box As TextBox = sender
+    Private Sub CancelTreeItemHeaderChangesAction(param As Object)
+        Dim box As TextBox = param
         Dim selItem As ISearchableTreeItem = box.DataContext
         If selItem IsNot Nothing AndAlso selItem.InEditMode = True Then
             ' A cancelled placeholder is removed and its parent is reselected. A cancelled rename
@@ -200,8 +200,8 @@ Public Class SearchableTree
     ''' The menu passes the right-clicked item as the parameter; RightClickedItem may already be
     ''' cleared by the menu's Closed handler when this runs.
     ''' </summary>
-    Private Sub RenameItemAction(sender As Object)
-        Dim item As ISearchableTreeItem = sender
+    Private Sub RenameItemAction(param As Object)
+        Dim item As ISearchableTreeItem = param
         If item IsNot Nothing AndAlso item.IsEditable = True Then
             item.InEditMode = True
             Me.PendingItem = item
@@ -210,7 +210,7 @@ Public Class SearchableTree
 
     Public ReadOnly Property ExpandAllCommand As IPermissionCommand = New RelayCommand(AddressOf ExpandAllAction)
 
-    Private Sub ExpandAllAction(sender As Object)
+    Private Sub ExpandAllAction(param As Object)
         Tree.ItemsSource = Nothing
         For Each item In ViewModel.Items
             SetExpansion(item, True)
@@ -221,18 +221,18 @@ Public Class SearchableTree
 
     Public ReadOnly Property CollapseAllCommand As IPermissionCommand = New RelayCommand(AddressOf CollapseAllAction)
 
-    Private Sub CollapseAllAction(sender As Object)
+    Private Sub CollapseAllAction(param As Object)
         Tree.ItemsSource = Nothing
-        Dim wrapper As IBindableCollection(Of ISearchableTreeItem) = Nothing
+        Dim itemsToCollapse As IBindableCollection(Of ISearchableTreeItem) = Nothing
         ' A single root stays expanded, and only its children are collapsed.
         If ViewModel.Items.Count = 1 Then
-            wrapper = ViewModel.Items.ElementAt(0).Children
+            itemsToCollapse = ViewModel.Items.ElementAt(0).Children
             ViewModel.Items.ElementAt(0).IsExpanded = True
         Else
-            wrapper = ViewModel.Items
+            itemsToCollapse = ViewModel.Items
         End If
 
-        For Each item In wrapper
+        For Each item In itemsToCollapse
             SetExpansion(item, False)
         Next
 
@@ -327,7 +327,7 @@ Public Class SearchableTree
         If PendingItem Is Nothing Then
             Dim eventSender As FrameworkElement = sender
             Dim item As ISearchableTreeItem = eventSender.DataContext
-            Dim buffer As New List(Of IContextMenuItem)
+            Dim menuItems As New List(Of IContextMenuItem)
             If ViewModel.AllowNewItems Then
                 If ViewModel.MaximumCreationDepth > 0 Then
                     Dim depth As Integer = 1
@@ -337,32 +337,32 @@ Public Class SearchableTree
                         parent = parent.Parent
                     End While
                     If depth < ViewModel.MaximumCreationDepth Then
-                        buffer.Add(New ContextMenuItem("Create New", CreateNewCommand, item))
+                        menuItems.Add(New ContextMenuItem("Create New", CreateNewCommand, item))
                     Else
-                        buffer.Add(New ContextMenuItem("Create New", New RelayCommand(Sub(p)
-                                                                                      End Sub, Function(p)
-                                                                                                   Return False
-                                                                                               End Function)))
+                        menuItems.Add(New ContextMenuItem("Create New", New RelayCommand(Sub(p)
+                                                                                         End Sub, Function(p)
+                                                                                                      Return False
+                                                                                                  End Function)))
                     End If
                 End If
             End If
 
             For Each menuItem In ViewModel.ItemMenuGenerator(item)
-                buffer.Add(menuItem)
+                menuItems.Add(menuItem)
             Next
 
             If item.IsEditable = True Then
-                buffer.Add(New ContextMenuItem("Rename", RenameItemCommand, item))
+                menuItems.Add(New ContextMenuItem("Rename", RenameItemCommand, item))
             End If
 
             ' The separator appears only when item-specific entries precede it.
-            If buffer.Count > 0 Then
-                buffer.Add(New ContextMenuSeparator)
+            If menuItems.Count > 0 Then
+                menuItems.Add(New ContextMenuSeparator)
             End If
-            buffer.Add(New ContextMenuItem("Expand All", ExpandAllCommand))
-            buffer.Add(New ContextMenuItem("Collapse All", CollapseAllCommand))
+            menuItems.Add(New ContextMenuItem("Expand All", ExpandAllCommand))
+            menuItems.Add(New ContextMenuItem("Collapse All", CollapseAllCommand))
 
-            Dim newMenu = New ContextMenu With {.PlacementTarget = eventSender, .ItemsSource = ContextMenuHelper.Sanitize(buffer)}
+            Dim newMenu = New ContextMenu With {.PlacementTarget = eventSender, .ItemsSource = ContextMenuHelper.Sanitize(menuItems)}
             AddHandler newMenu.Closed, AddressOf ContextMenu_Closed
             newMenu.IsOpen = True
             RightClickedItem = item
@@ -380,12 +380,12 @@ Public Class SearchableTree
         Dim menu As ContextMenu = sender
         RemoveHandler menu.Closed, AddressOf ContextMenu_Closed
         RightClickedItem = Nothing
-        For Each disposable In menu.ItemsSource
-            Dim temp As IContextMenuItem = disposable
+        For Each entry In menu.ItemsSource
+            Dim menuItem As IContextMenuItem = entry
             ' Only entries built around this control's own commands are disposed. Entries from
             ' ItemMenuGenerator are not disposed here.
-            If temp.Command Is RenameItemCommand OrElse temp.Command Is CreateNewCommand Then
-                temp.Dispose()
+            If menuItem.Command Is RenameItemCommand OrElse menuItem.Command Is CreateNewCommand Then
+                menuItem.Dispose()
             End If
         Next
     End Sub
@@ -724,8 +724,8 @@ Public Class SearchableTree
 #Region "Command Property Implementation(s)"
     Public ReadOnly Property SearchCommand As ICommand = New RelayCommand(AddressOf SearchAction)
 
-    Private Sub SearchAction(sender As Object)
-        Me.SearchText = CStr(sender)
+    Private Sub SearchAction(param As Object)
+        Me.SearchText = CStr(param)
     End Sub
 
     ''' <summary>

@@ -12,7 +12,7 @@ Namespace Controls.SearchableTree.Classes
 
         Public Sub New(Optional items As IEnumerable(Of ISearchableTreeItem) = Nothing,
                        Optional allowNewItems As Boolean = False,
-                       Optional maximumCreationDepth As Integer = 2147483647,
+                       Optional maximumCreationDepth As Integer = Integer.MaxValue,
                        Optional mode As TreeSelectionMode = TreeSelectionMode.Default,
                        Optional defaultSelectFirstNode As Boolean = True)
 
@@ -102,16 +102,16 @@ Namespace Controls.SearchableTree.Classes
             End Set
         End Property
 
-        Private _useNormalSearch As Boolean = False
+        Private _searchOnEnterKey As Boolean = False
         ''' <summary>
-        ''' Only subclasses can set this; the backing field has a different name.
+        ''' Only subclasses can set this.
         ''' </summary>
         Public Overridable Property SearchOnEnterKey As Boolean Implements ISearchableTreeViewModel.SearchOnEnterKey
             Get
-                Return _useNormalSearch
+                Return _searchOnEnterKey
             End Get
             Protected Set(value As Boolean)
-                SetProperty(_useNormalSearch, value, NameOf(SearchOnEnterKey))
+                SetProperty(_searchOnEnterKey, value, NameOf(SearchOnEnterKey))
             End Set
         End Property
 
