@@ -27,7 +27,7 @@ Public Class SelectedNodeTreeView
     ''' Copies the tree's read-only SelectedItem into SelectedNode so XAML bindings can follow the
     ''' selection.
     ''' </summary>
-    Private Sub SIC(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles Me.SelectedItemChanged
+    Private Sub SelectedNodeTreeView_SelectedItemChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of Object)) Handles Me.SelectedItemChanged
         If e.NewValue IsNot Nothing AndAlso TypeOf e.NewValue Is LTTreeViewItem Then
             SelectedNode = DirectCast(e.NewValue, LTTreeViewItem)
         End If
