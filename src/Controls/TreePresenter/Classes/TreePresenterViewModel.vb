@@ -68,16 +68,16 @@ Namespace Controls.TreePresenter.Classes
         ''' selection or the root selected, the result is "".
         ''' </summary>
         Protected Overridable Function GenerateTitle() As String Implements Interfaces.ITreePresenterViewModel.GenerateTitle
-            Dim Search = SearchableTreeViewModel.SelectedItem
+            Dim item = SearchableTreeViewModel.SelectedItem
             Dim parts As New Stack(Of String)()
-            While Search IsNot Nothing AndAlso Search.Parent IsNot Nothing
-                parts.Push(Search.Header)
-                Search = Search.Parent
+            While item IsNot Nothing AndAlso item.Parent IsNot Nothing
+                parts.Push(item.Header)
+                item = item.Parent
             End While
 
-            Dim Final = String.Join(" : ", parts)
+            Dim title = String.Join(" : ", parts)
             parts.Clear()
-            Return Final
+            Return title
         End Function
     End Class
 End Namespace

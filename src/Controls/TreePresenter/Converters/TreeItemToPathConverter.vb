@@ -5,11 +5,11 @@ Namespace Controls.TreePresenter.Converters
     ''' </summary>
     Friend Class TreeItemToPathConverter : Implements Windows.Data.IValueConverter
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As System.Globalization.CultureInfo) As Object Implements System.Windows.Data.IValueConverter.Convert
-            Dim SelectedItem = TryCast(value, Controls.SearchableTree.Interfaces.ISearchableTreeItem)
+            Dim item = TryCast(value, Controls.SearchableTree.Interfaces.ISearchableTreeItem)
             Dim parts As New Stack(Of String)()
-            While SelectedItem IsNot Nothing
-                parts.Push(SelectedItem.Header)
-                SelectedItem = SelectedItem.Parent
+            While item IsNot Nothing
+                parts.Push(item.Header)
+                item = item.Parent
             End While
             Return String.Join(" : ", parts)
         End Function
