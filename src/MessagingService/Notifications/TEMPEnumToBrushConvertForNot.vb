@@ -14,28 +14,23 @@ Namespace MessagingService.Notifications
         Public Function Convert(value As Object, targetType As Type, parameter As Object,
                                 culture As CultureInfo) As Object _
             Implements IValueConverter.Convert
-            Dim returnVal As Object
-            Dim ids As NotificationMessageGrade = CType(value, NotificationMessageGrade)
-            Select Case ids
+            Dim brush As Object
+            Dim grade As NotificationMessageGrade = CType(value, NotificationMessageGrade)
+            Select Case grade
                 Case NotificationMessageGrade.None
-                    returnVal = Nothing
-                    Exit Select
+                    brush = Nothing
                 Case NotificationMessageGrade.Error
                     ' An alpha of 255 makes the colour fully opaque. The same holds for the two
                     ' other brushes.
-                    returnVal = New SolidColorBrush(Color.FromArgb(255, 255, 50, 50))
-                    Exit Select
+                    brush = New SolidColorBrush(Color.FromArgb(255, 255, 50, 50))
                 Case NotificationMessageGrade.Warning
-                    returnVal = New SolidColorBrush(Color.FromArgb(255, 213, 255, 63))
-                    Exit Select
+                    brush = New SolidColorBrush(Color.FromArgb(255, 213, 255, 63))
                 Case NotificationMessageGrade.Ok
-                    returnVal = New SolidColorBrush(Color.FromArgb(255, 50, 255, 50))
-                    Exit Select
+                    brush = New SolidColorBrush(Color.FromArgb(255, 50, 255, 50))
                 Case Else
-                    returnVal = Nothing
-                    Exit Select
+                    brush = Nothing
             End Select
-            Return returnVal
+            Return brush
         End Function
 
         ''' <summary>

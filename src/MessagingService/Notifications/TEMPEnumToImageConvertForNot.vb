@@ -13,25 +13,25 @@ Namespace MessagingService.Notifications
 
         Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As CultureInfo) As Object _
             Implements IValueConverter.Convert
-            Dim returnVal As Object
+            Dim imageSource As Object
             Dim messageType As NotificationMessageType = CType(value, NotificationMessageType)
             If messageType = NotificationMessageType.None Then
-                returnVal = Nothing
+                imageSource = Nothing
             Else
                 Dim iconBitmap As System.Drawing.Bitmap = ThisTempEnumFunc(messageType)
                 If iconBitmap Is Nothing Then
-                    returnVal = Nothing
+                    imageSource = Nothing
                 Else
                     ' Int32Rect.Empty copies the whole bitmap, and FromEmptyOptions keeps its
                     ' original pixel size. The copy no longer needs the GDI handle.
                     Dim hBitmap As IntPtr = iconBitmap.GetHbitmap()
-                    returnVal = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap,
+                    imageSource = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap,
                                                                       IntPtr.Zero, Int32Rect.Empty,
                                                                       System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
                     DeleteObject(hBitmap)
                 End If
             End If
-            Return returnVal
+            Return imageSource
         End Function
 
         <System.Runtime.InteropServices.DllImport("gdi32.dll")>
