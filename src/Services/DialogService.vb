@@ -110,9 +110,8 @@ Namespace Services
         ''' </summary>
         Private Sub ViewClosing_Handler(ByVal sender As Object, ByVal e As EventArgs)
             Dim win = CType(sender, Window)
-            Dim service = Me
-            If service IsNot Nothing AndAlso service._view Is win Then
-                service.ClearView()
+            If _view Is win Then
+                ClearView()
             End If
             RemoveHandler win.Closing, AddressOf ViewClosing_Handler
         End Sub
@@ -183,16 +182,12 @@ Namespace Services
             Select Case buttons
                 Case IDialogService.DialogButtons.Ok
                     result = MessageBoxButton.OK
-                    Exit Select
                 Case IDialogService.DialogButtons.OkCancel
                     result = MessageBoxButton.OKCancel
-                    Exit Select
                 Case IDialogService.DialogButtons.YesNo
                     result = MessageBoxButton.YesNo
-                    Exit Select
                 Case IDialogService.DialogButtons.YesNoCancel
                     result = MessageBoxButton.YesNoCancel
-                    Exit Select
             End Select
             Return result
         End Function
@@ -416,9 +411,9 @@ Namespace Services
             ' The current view is used as owner directly if it is a Window; otherwise its
             ' enclosing Window is used.
             If _view IsNot Nothing Then
-                Dim c_view = TryCast(_view, Window)
-                If c_view IsNot Nothing Then
-                    win.Owner = c_view
+                Dim ownerWindow = TryCast(_view, Window)
+                If ownerWindow IsNot Nothing Then
+                    win.Owner = ownerWindow
                 Else
                     win.Owner = HelperFunctions.TryFindParent(Of Window)(_view, True)
                 End If
@@ -452,9 +447,9 @@ Namespace Services
 
             End If
             If _view IsNot Nothing Then
-                Dim c_view = TryCast(_view, Window)
-                If c_view IsNot Nothing Then
-                    win.Owner = c_view
+                Dim ownerWindow = TryCast(_view, Window)
+                If ownerWindow IsNot Nothing Then
+                    win.Owner = ownerWindow
                 Else
                     win.Owner = HelperFunctions.TryFindParent(Of Window)(_view, True)
                 End If
@@ -544,12 +539,12 @@ Namespace Services
             End If
 
             Dim viewType As Type = Nothing
-            Dim VMType As Type = viewModel.GetType
+            Dim viewModelType As Type = viewModel.GetType
             Dim secondaryType As Type = Nothing
 
-            If DialogService.Types.TryGetValue(VMType, viewType) Then
+            If DialogService.Types.TryGetValue(viewModelType, viewType) Then
                 Return Activator.CreateInstance(viewType)
-            ElseIf DialogService.SecondaryTypes.TryGetValue(VMType, secondaryType) Then
+            ElseIf DialogService.SecondaryTypes.TryGetValue(viewModelType, secondaryType) Then
                 If DialogService.Types.TryGetValue(secondaryType, viewType) Then
                     Return Activator.CreateInstance(viewType)
                 Else
@@ -560,12 +555,12 @@ Namespace Services
                 ' matches several registered base types or interfaces, which view wins is not
                 ' fixed.
                 For Each key As Type In DialogService.Types.Keys
-                    If key.IsAssignableFrom(VMType) Then
+                    If key.IsAssignableFrom(viewModelType) Then
                         If DialogService.Types.TryGetValue(key, viewType) Then
                             ' Caches the matched key so later calls for the same concrete type
                             ' skip the scan. Entries are never removed, so the first match stays
                             ' for the life of the process.
-                            DialogService.SecondaryTypes.TryAdd(VMType, key)
+                            DialogService.SecondaryTypes.TryAdd(viewModelType, key)
                             Return Activator.CreateInstance(viewType)
                         End If
                     End If
