@@ -57,7 +57,7 @@ Namespace Services.IconService
             End If
             ' An empty merged dictionary makes ElementAt throw ArgumentOutOfRangeException.
             For Each dic As ResourceDictionary In provider.IconDictionary.MergedDictionaries
-                Dim iconInfo = CType(dic.Values.Cast(Of IIconInfo).ElementAt(0), IIconInfo)
+                Dim iconInfo = dic.Values.Cast(Of IIconInfo).ElementAt(0)
                 Dim key = dic.Keys.Cast(Of Integer).ElementAt(0)
 
                 ' For the built-in provider, duplicates replace the earlier icon; for other
