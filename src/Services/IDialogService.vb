@@ -37,7 +37,7 @@ Public Interface IDialogService
     Function ShowDialog(title As String, viewModel As Services.Interfaces.IPredefinedButtonsDialogViewModel, Optional UseWin8Style As Boolean? = Nothing) As UICommand
 
     ''' <summary>
-    ''' Okre?la jakie przyciski maj? si? pojawi? w dialogu.
+    ''' Określa jakie przyciski mają się pojawić w dialogu.
     ''' </summary>
     Enum DialogButtons
         ''' <summary>
@@ -50,7 +50,7 @@ Public Interface IDialogService
     End Enum
 
     ''' <summary>
-    ''' Odpowied? dialogu. Ok wskazuje, ?e u?ytkownik wcisn?? "Ok", Cancel - "Cancel".
+    ''' Odpowiedź dialogu. Ok wskazuje, że użytkownik wcisnął "Ok", Cancel - "Cancel".
     ''' </summary>
     Enum DialogResult
         ''' <summary>
