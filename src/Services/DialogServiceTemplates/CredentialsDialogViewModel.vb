@@ -18,9 +18,6 @@ Namespace Services.DialogServiceTemplates
         Implements IDisposable
         Implements IDialogButtonProvider
 
-
-
-
         Dim _localizer As New LocalizationExtension()
         Dim _okUICommand As UICommand
         Dim _cancelUICommand As UICommand
