@@ -210,12 +210,12 @@ Namespace Services.WindowService
 
             ' The view is disposed here only after the modal loop has ended and the window has
             ' closed.
-            Dim LRetVal = LContainer.ShowDialog()
+            Dim LResult = LContainer.ShowDialog()
 
             'Ensure View is Disposed when control returns
             If TypeOf LView Is IDisposable Then DirectCast(LView, IDisposable).Dispose()
 
-            Return LRetVal
+            Return LResult
 
         End Function
         Public Function ShowModal(viewModel As Object, view As FrameworkElement, title As String, provider As IDialogButtonProvider, Optional allowResize As Boolean = True) As Enums.DialogResult Implements IWindowService.ShowModal
@@ -237,12 +237,12 @@ Namespace Services.WindowService
             If Not allowResize Then LContainer.ResizeMode = ResizeMode.NoResize
             AddHandler LContainer.Closed, AddressOf Window_Closed_DisposeElements
 
-            Dim LRetVal = LContainer.ShowDialog()
+            Dim LResult = LContainer.ShowDialog()
 
             'Ensure View is Disposed when control returns
             If TypeOf view Is IDisposable Then DirectCast(view, IDisposable).Dispose()
 
-            Return LRetVal
+            Return LResult
 
         End Function
         Public Function ShowModal(viewModel As IDialogButtonProvider, title As String, Optional allowResize As Boolean = True) As Enums.DialogResult Implements IWindowService.ShowModal
@@ -266,12 +266,12 @@ Namespace Services.WindowService
             If Not allowResize Then LContainer.ResizeMode = ResizeMode.NoResize
             AddHandler LContainer.Closed, AddressOf Window_Closed_DisposeElements
 
-            Dim LRetVal = LContainer.ShowDialog()
+            Dim LResult = LContainer.ShowDialog()
 
             'Ensure View is Disposed when control returns
             If TypeOf LView Is IDisposable Then DirectCast(LView, IDisposable).Dispose()
 
-            Return LRetVal
+            Return LResult
 
         End Function
 #End Region
@@ -397,20 +397,20 @@ Namespace Services.WindowService
         ''' <returns>The correct view (Generated)</returns>
         ''' <exception cref="KeyNotFoundException">Thrown when no match is found</exception>
         Private Function CreateView(viewModel As Object) As FrameworkElement
-            Dim LResult As Type = Nothing
+            Dim LViewType As Type = Nothing
             Dim LViewModelType As Type = viewModel.GetType
 
-            Dim LSecondaryValue As Type = Nothing
+            Dim LBaseKey As Type = Nothing
 
             ' Views are created through Activator, so mapped view types need a public
             ' parameterless constructor.
-            If Types.TryGetValue(LViewModelType, LResult) Then Return CType(Activator.CreateInstance(LResult), FrameworkElement)
+            If Types.TryGetValue(LViewModelType, LViewType) Then Return CType(Activator.CreateInstance(LViewType), FrameworkElement)
 
             ' SecondaryTypes caches the matching base key, not the view type. The view is read
             ' again from Types.
-            If SecondaryTypes.TryGetValue(LViewModelType, LSecondaryValue) Then
+            If SecondaryTypes.TryGetValue(LViewModelType, LBaseKey) Then
                 'Recall the secondary relation's primary value
-                If Types.TryGetValue(LSecondaryValue, LResult) Then Return CType(Activator.CreateInstance(LResult), FrameworkElement)
+                If Types.TryGetValue(LBaseKey, LViewType) Then Return CType(Activator.CreateInstance(LViewType), FrameworkElement)
             Else
 
                 'Search for base class or interface matching View Model Base Class or Interface inheritance, press into Secondary Types
@@ -418,9 +418,9 @@ Namespace Services.WindowService
                     ' First assignable key in enumeration order wins. Example: a class
                     ' implementing IGridControlViewModel caches to that interface and yields a
                     ' GridControl.
-                    If LKey.IsAssignableFrom(LViewModelType) AndAlso Types.TryGetValue(LKey, LResult) Then
+                    If LKey.IsAssignableFrom(LViewModelType) AndAlso Types.TryGetValue(LKey, LViewType) Then
                         SecondaryTypes.TryAdd(LViewModelType, LKey)
-                        Return CType(Activator.CreateInstance(LResult), FrameworkElement)
+                        Return CType(Activator.CreateInstance(LViewType), FrameworkElement)
                     End If
 
                 Next
@@ -436,24 +436,24 @@ Namespace Services.WindowService
         ''' ArgumentException.
         ''' </summary>
         Private Shared Function CreateDefaultProvider(buttons As Enums.DialogButtons) As IDialogButtonProvider
-            Dim LRetVal As IDialogButtonProvider
+            Dim LProvider As IDialogButtonProvider
 
             Select Case buttons
                 Case Enums.DialogButtons.Ok
-                    LRetVal = New OkButtonProvider
+                    LProvider = New OkButtonProvider
                 Case Enums.DialogButtons.OkCancel
-                    LRetVal = New OkCancelButtonProvider
+                    LProvider = New OkCancelButtonProvider
                 Case Enums.DialogButtons.YesNo
-                    LRetVal = New YesNoButtonProvider
+                    LProvider = New YesNoButtonProvider
                 Case Enums.DialogButtons.YesNoCancel
-                    LRetVal = New YesNoCancelButtonProvider
+                    LProvider = New YesNoCancelButtonProvider
                 Case Enums.DialogButtons.SaveCancel
-                    LRetVal = New SaveCancelButtonProvider
+                    LProvider = New SaveCancelButtonProvider
                 Case Else
                     Throw New ArgumentException($"{NameOf(WindowService)}.DialogButtonsToProvider: Argument is not valid")
             End Select
 
-            Return LRetVal
+            Return LProvider
 
         End Function
 
@@ -517,7 +517,7 @@ Namespace Services.WindowService
         Private Function GetInputBoxReturnValue(boxType As Enums.InputBoxType, title As String, question As String, defaultValue As String, submitButtonText As String, hintText As String) As String
             ' Stays empty unless the dialog closes with Save, so cancelling and submitting empty
             ' input give the same result.
-            Dim LRetVal As String = String.Empty
+            Dim LUserInput As String = String.Empty
 
             Dim LViewModel As New InputBoxViewModel(boxType, question, defaultValue, hintText, submitButtonText, False)
 
@@ -540,9 +540,9 @@ Namespace Services.WindowService
             AddHandler LContainer.Loaded, AddressOf Window_Loaded_SetDimensions
             AddHandler LContainer.Closed, AddressOf Window_Closed_DisposeElements
 
-            If LContainer.ShowDialog = Enums.DialogResult.Save Then LRetVal = LViewModel.UserInput
+            If LContainer.ShowDialog = Enums.DialogResult.Save Then LUserInput = LViewModel.UserInput
 
-            Return LRetVal
+            Return LUserInput
         End Function
 
 #End Region
