@@ -16,13 +16,13 @@ Namespace Services.WindowService.Templates
             ' Focuses only the box matching the type. Select-all lets typing replace prefilled
             ' text.
             If TypeOf (DataContext) Is IInputBoxViewModel Then
-                Dim box = CType(DataContext, IInputBoxViewModel)
-                If box.BoxType = Enums.InputBoxType.SingleLine Then
+                Dim viewModel = CType(DataContext, IInputBoxViewModel)
+                If viewModel.BoxType = Enums.InputBoxType.SingleLine Then
                     SmallInputBox.Searcher.Focus()
                     SmallInputBox.Searcher.SelectAll()
-                ElseIf box.BoxType = Enums.InputBoxType.MultiLine Then
+                ElseIf viewModel.BoxType = Enums.InputBoxType.MultiLine Then
                     LargeInputBox.Focus()
-                ElseIf box.BoxType = Enums.InputBoxType.Masked Then
+                ElseIf viewModel.BoxType = Enums.InputBoxType.Masked Then
                     MaskedInputBox.Focus()
                     MaskedInputBox.SelectAll()
                 End If
