@@ -1,9 +1,7 @@
 Imports DevExpress.Data.Filtering
 Imports DevExpress.Data
-Imports IxbeDor.ODataServerMode.Services.DataModel
 Imports System.Linq.Expressions
 Imports IxbeDor.ODataServerMode.Helpers
-Imports IxbeDor.ODataServerMode.Services.Metadata
 Imports DevExpress.Data.Helpers
 
 Namespace ODataServerMode.Helpers
@@ -153,9 +151,9 @@ Namespace ODataServerMode.Helpers
             Return CriteriaToQueryableExtender.EvaluateOnInstance(ODataServerModeCore.ConverterForInstance, Me._source.ElementType, row, criteriaOperator)
         End Function
 
-        Protected Overrides Function ResolveKeyType(ByVal singleKeyCritterion As CriteriaOperator) As Type
+        Protected Overrides Function ResolveKeyType(ByVal singleKeyCriterion As CriteriaOperator) As Type
             ' The key type comes from the element type of a one-row key projection.
-            Return ODataLinqHelpers.SelectFieldValues(ODataLinqHelpers.TakeData(_source, 1), singleKeyCritterion).ElementType
+            Return ODataLinqHelpers.SelectFieldValues(ODataLinqHelpers.TakeData(_source, 1), singleKeyCriterion).ElementType
         End Function
 
         Protected Overrides Function ResolveRowType() As Type
