@@ -24,9 +24,9 @@ Namespace ODataServerMode.Helpers
         ''' CatchUp runs before anyone can subscribe, so ListChanged raised here reaches no outside
         ''' handler.
         ''' </summary>
-        Public Sub New(ByVal owner__1 As IODataServerModeFrontEndOwner, ByVal extender__2 As ServerModeCoreExtender)
-            Owner = owner__1
-            Extender = extender__2
+        Public Sub New(ByVal owner As IODataServerModeFrontEndOwner, ByVal extender As ServerModeCoreExtender)
+            Me.Owner = owner
+            Me.Extender = extender
             Me.CatchUp()
         End Sub
 
@@ -171,7 +171,7 @@ Namespace ODataServerMode.Helpers
         #End Region
 
         #Region "DXClone"
-        Private Function DevExpress_Data_Helpers_IDXCloneable_DXClone() As Object Implements IDXCloneable.DXClone
+        Private Function IDXCloneable_DXClone() As Object Implements IDXCloneable.DXClone
             Return DXClone()
         End Function
 
@@ -223,8 +223,7 @@ Namespace ODataServerMode.Helpers
             If _IsReadyForTakeOff Then
                 Throw New NotSupportedException()
             End If
-            Dim result = New Object()
-            Return result
+            Return New Object()
         End Function
 
         Public ReadOnly Property AllowEdit() As Boolean Implements IBindingList.AllowEdit
@@ -308,62 +307,62 @@ Namespace ODataServerMode.Helpers
         ''' Every IList member goes to the wrapper and creates it if none exists.
         ''' </summary>
         Public Function Add(ByVal value As Object) As Integer Implements IList.Add
-            Return (CType(Wrapper, IList)).Add(value)
+            Return Wrapper.Add(value)
         End Function
 
         Public Sub Clear() Implements IList.Clear
-            CType(Wrapper, IList).Clear()
+            Wrapper.Clear()
         End Sub
 
         Public Function Contains(ByVal value As Object) As Boolean Implements IList.Contains
-            Return (CType(Wrapper, IList)).Contains(value)
+            Return Wrapper.Contains(value)
         End Function
 
         Public Function IndexOf(ByVal value As Object) As Integer Implements IList.IndexOf
-            Return (CType(Wrapper, IList)).IndexOf(value)
+            Return Wrapper.IndexOf(value)
         End Function
 
         Public Sub Insert(ByVal index As Integer, ByVal value As Object) Implements IList.Insert
-            CType(Wrapper, IList).Insert(index, value)
+            Wrapper.Insert(index, value)
         End Sub
 
         Public ReadOnly Property IsFixedSize() As Boolean Implements IList.IsFixedSize
             Get
-                Return (CType(Wrapper, IList)).IsFixedSize
+                Return Wrapper.IsFixedSize
             End Get
         End Property
 
         Public ReadOnly Property IsReadOnly() As Boolean Implements IList.IsReadOnly
             Get
-                Return (CType(Wrapper, IList)).IsReadOnly
+                Return Wrapper.IsReadOnly
             End Get
         End Property
 
         Public Sub Remove(ByVal value As Object) Implements IList.Remove
-            CType(Wrapper, IList).Remove(value)
+            Wrapper.Remove(value)
         End Sub
 
         Public Sub RemoveAt(ByVal index As Integer) Implements IList.RemoveAt
-            CType(Wrapper, IList).RemoveAt(index)
+            Wrapper.RemoveAt(index)
         End Sub
 
         Public Property Item(ByVal index As Integer) As Object Implements IList.Item
             Get
-                Return (CType(Wrapper, IList)).Item(index)
+                Return Wrapper.Item(index)
             End Get
             Set(ByVal value As Object)
-                CType(Wrapper, IList).Item(index) = value
+                Wrapper.Item(index) = value
             End Set
         End Property
         #End Region
         #Region "ICollection"
         Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
-            CType(Wrapper, ICollection).CopyTo(array, index)
+            Wrapper.CopyTo(array, index)
         End Sub
 
         Public ReadOnly Property Count() As Integer Implements ICollection.Count
             Get
-                Return (CType(Wrapper, ICollection)).Count
+                Return Wrapper.Count
             End Get
         End Property
 
@@ -382,7 +381,7 @@ Namespace ODataServerMode.Helpers
 
         #Region "IEnumerable"
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return (CType(Wrapper, IEnumerable)).GetEnumerator()
+            Return Wrapper.GetEnumerator()
         End Function
         #End Region
         #Region "IListServerHints"
