@@ -62,10 +62,10 @@ Public Class ServerModeGridHelper
                 End If
                 ' Server-mode rows arrive wrapped in a thread-safe proxy, and the original row is
                 ' stored so consumers get their own data objects.
-                Dim handleServerModeRow As ReadonlyThreadSafeProxyForObjectFromAnotherThread = TryCast(row,
+                Dim proxyRow As ReadonlyThreadSafeProxyForObjectFromAnotherThread = TryCast(row,
                     ReadonlyThreadSafeProxyForObjectFromAnotherThread)
-                If handleServerModeRow IsNot Nothing Then
-                    selectedItems.Add(handleServerModeRow.OriginalRow)
+                If proxyRow IsNot Nothing Then
+                    selectedItems.Add(proxyRow.OriginalRow)
                 Else
                     selectedItems.Add(row)
                 End If
@@ -107,18 +107,18 @@ Public Class ServerModeGridHelper
             RemoveHandler grid.CurrentItemChanged, New CurrentItemChangedEventHandler(AddressOf GridCurrentItemChangedHandler)
             ' The source's KeyExpression property, read by reflection, names the key property on
             ' each item.
-            Dim kePi = If(grid.ItemsSource Is Nothing, Nothing, grid.ItemsSource.[GetType]().GetProperty("KeyExpression"))
-            Dim ke As String = Nothing
-            If kePi IsNot Nothing Then
-                ke = TryCast(kePi.GetValue(grid.ItemsSource), String)
+            Dim keyExpressionProperty = If(grid.ItemsSource Is Nothing, Nothing, grid.ItemsSource.[GetType]().GetProperty("KeyExpression"))
+            Dim keyExpression As String = Nothing
+            If keyExpressionProperty IsNot Nothing Then
+                keyExpression = TryCast(keyExpressionProperty.GetValue(grid.ItemsSource), String)
             End If
-            If e.NewValue IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ke) Then
-                Dim valuePI = e.NewValue.GetType().GetProperty(ke)
-                If valuePI IsNot Nothing Then
+            If e.NewValue IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(keyExpression) Then
+                Dim keyProperty = e.NewValue.GetType().GetProperty(keyExpression)
+                If keyProperty IsNot Nothing Then
                     ' Locates the row by key asynchronously and applies the result on the UI
                     ' thread. Integer.MinValue is treated as no row found, and focus then falls
                     ' back to the first row.
-                    grid.FindRowByValueAsync(ke, valuePI.GetValue(e.NewValue)).ContinueWith(
+                    grid.FindRowByValueAsync(keyExpression, keyProperty.GetValue(e.NewValue)).ContinueWith(
                         Sub(t)
                             grid.Dispatcher.Invoke(
                                 Sub()
@@ -148,10 +148,10 @@ Public Class ServerModeGridHelper
             ' Rows still loading are ignored, so SelectedItem keeps its last loaded value.
             If TypeOf item Is NotLoadedObject Then Return
 
-            Dim handleServerModeRow As ReadonlyThreadSafeProxyForObjectFromAnotherThread = TryCast(item,
+            Dim proxyRow As ReadonlyThreadSafeProxyForObjectFromAnotherThread = TryCast(item,
                 ReadonlyThreadSafeProxyForObjectFromAnotherThread)
-            If handleServerModeRow IsNot Nothing Then
-                item = handleServerModeRow.OriginalRow
+            If proxyRow IsNot Nothing Then
+                item = proxyRow.OriginalRow
             End If
 
             Dim grid = TryCast(sender, GridControl)
