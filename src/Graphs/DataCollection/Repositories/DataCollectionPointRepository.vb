@@ -115,7 +115,7 @@ Namespace Graphs.DataCollection.Repositories
             Dim safeParams As IList(Of IQueryParameter) = New List(Of IQueryParameter)
             If parameters IsNot Nothing Then
 
-                safeParams = CType(parameters, IList(Of IQueryParameter))
+                safeParams = parameters
             End If
 
             Return New ParameterizedQuery With {
@@ -153,7 +153,6 @@ Namespace Graphs.DataCollection.Repositories
                         Throw New ArgumentException("Invalid EventDate", ex)
                     End Try
 
-                    Exit Select
                 Case IDataCollectionPoint.Period.Weekly
 
                     Try
@@ -166,7 +165,6 @@ Namespace Graphs.DataCollection.Repositories
                         Throw New ArgumentException("Invalid Year or Week", ex)
                     End Try
 
-                    Exit Select
                 Case IDataCollectionPoint.Period.Monthly
 
                     Try
@@ -177,7 +175,6 @@ Namespace Graphs.DataCollection.Repositories
                         Throw New ArgumentException("Invalid Year or Month", ex)
                     End Try
 
-                    Exit Select
                 Case IDataCollectionPoint.Period.Yearly
 
                     Try
@@ -187,7 +184,6 @@ Namespace Graphs.DataCollection.Repositories
                         Throw New ArgumentException("Invalid Year", ex)
                     End Try
 
-                    Exit Select
             End Select
 
             ' Catches any period that no case handles, and also a stored date equal to
