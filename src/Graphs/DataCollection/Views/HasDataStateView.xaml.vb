@@ -1,7 +1,7 @@
 Namespace Graphs.DataCollection.Views
 
 ''' <summary>
-''' Interaction logic for the Hasdatastate view.
+''' Interaction logic for the HasDataState view.
 ''' </summary>
 Public Class HasDataStateView
 
