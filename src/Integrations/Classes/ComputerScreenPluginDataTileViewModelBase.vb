@@ -142,8 +142,7 @@ Public MustInherit Class ComputerScreenPluginDataTileViewModelBase
                 ' tile's ObjectId, so listeners can briefly see an old context.
                 SetProperty(_state, value, NameOf(State))
                 Dim stateViewModel As IComputerScreenPluginDataTileStateViewModel = Nothing
-                Dim newState = value
-                Select Case newState
+                Select Case value
                     Case DataTileState.Maximized
                         ' TryCast yields Nothing for state view models that do not implement
                         ' IComputerScreenPluginDataTileStateViewModel, and those are left
