@@ -6,7 +6,7 @@ Namespace DevExpress.Xpf.Bars
     Public Interface IBarManagerControllerAction
     End Interface
 
-    Partial Public Class BarItem
+    Public Class BarItem
         Implements IBarManagerControllerAction
 
         Public Property Content As Object
@@ -14,24 +14,24 @@ Namespace DevExpress.Xpf.Bars
         Public Property CommandParameter As Object
     End Class
 
-    Partial Public Class BarButtonItem
+    Public Class BarButtonItem
         Inherits BarItem
     End Class
 
-    Partial Public Class BarSubItem
+    Public Class BarSubItem
         Inherits BarItem
 
         Public Property ItemLinksSource As IEnumerable
     End Class
 
-    Partial Public Class BarItemSeparator
+    Public Class BarItemSeparator
         Implements IBarManagerControllerAction
     End Class
 
     ''' <summary>
     ''' Removes the item named ItemName, and its links, from a menu.
     ''' </summary>
-    Partial Public Class RemoveBarItemAndLinkAction
+    Public Class RemoveBarItemAndLinkAction
         Implements IBarManagerControllerAction
 
         Public Property ItemName As String

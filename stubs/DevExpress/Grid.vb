@@ -23,7 +23,7 @@ Namespace DevExpress.Xpf.Grid
     ''' Items, selection and filter of a data control. The visible row count follows the items,
     ''' since the stand-in filters nothing.
     ''' </summary>
-    Partial Public MustInherit Class DataControlBase
+    Public MustInherit Class DataControlBase
         Inherits Control
         Implements INotifyPropertyChanged
 
@@ -186,7 +186,7 @@ Namespace DevExpress.Xpf.Grid
     ''' The grid: columns, sorting, summaries and one view. Selection changes and current item
     ''' changes are raised as they happen.
     ''' </summary>
-    Partial Public Class GridControl
+    Public Class GridControl
         Inherits DataControlBase
 
         Public Shared ReadOnly CurrentItemProperty As DependencyProperty = DependencyProperty.Register("CurrentItem", GetType(Object), GetType(GridControl), New PropertyMetadata(Nothing, AddressOf OnCurrentItemChanged))
@@ -327,7 +327,7 @@ Namespace DevExpress.Xpf.Grid
     ''' <summary>
     ''' A view of a data control: focus, column chooser, menus, filter editor and search control.
     ''' </summary>
-    Partial Public MustInherit Class DataViewBase
+    Public MustInherit Class DataViewBase
         Inherits Control
 
         Public Shared ReadOnly SearchControlProperty As DependencyProperty = DependencyProperty.Register("SearchControl", GetType(GridSearchControl), GetType(DataViewBase))
@@ -407,7 +407,7 @@ Namespace DevExpress.Xpf.Grid
         End Sub
     End Class
 
-    Partial Public MustInherit Class GridViewBase
+    Public MustInherit Class GridViewBase
         Inherits DataViewBase
 
         Public ReadOnly Property Grid As GridControl
@@ -448,7 +448,7 @@ Namespace DevExpress.Xpf.Grid
         Public Property InRowCell As Boolean
     End Class
 
-    Partial Public Class TableView
+    Public Class TableView
         Inherits GridViewBase
 
         Public Property AutoWidth As Boolean
@@ -466,7 +466,7 @@ Namespace DevExpress.Xpf.Grid
     ''' <summary>
     ''' A column. Hiding it calls OnVisibleChanged.
     ''' </summary>
-    Partial Public MustInherit Class ColumnBase
+    Public MustInherit Class ColumnBase
         Inherits FrameworkContentElement
         Implements IDataColumnInfo
 
@@ -501,14 +501,14 @@ Namespace DevExpress.Xpf.Grid
         End Sub
     End Class
 
-    Partial Public Class GridColumn
+    Public Class GridColumn
         Inherits ColumnBase
     End Class
 
     ''' <summary>
     ''' Keeps the search text; each change rebuilds the filter criteria.
     ''' </summary>
-    Partial Public Class GridSearchControl
+    Public Class GridSearchControl
         Inherits Control
 
         Public Shared ReadOnly ViewProperty As DependencyProperty = DependencyProperty.Register("View", GetType(DataViewBase), GetType(GridSearchControl))

@@ -7,11 +7,11 @@ Namespace DevExpress.Mvvm.UI
     ''' <summary>
     ''' Base of converters that turn an event's arguments into a command parameter.
     ''' </summary>
-    Partial Public MustInherit Class EventArgsConverterBase(Of TArgs)
+    Public MustInherit Class EventArgsConverterBase(Of TArgs)
         Protected MustOverride Function Convert(sender As Object, args As TArgs) As Object
     End Class
 
-    Partial Public NotInheritable Class LayoutTreeHelper
+    Public NotInheritable Class LayoutTreeHelper
         Private Sub New()
         End Sub
 

@@ -15,7 +15,7 @@ Namespace DevExpress.Mvvm
     ''' One dialog button: its caption, the command it runs, whether Enter or Escape picks it, and a
     ''' tag the caller reads back from the command that closed the dialog.
     ''' </summary>
-    Partial Public Class UICommand
+    Public Class UICommand
         Public Sub New()
         End Sub
 

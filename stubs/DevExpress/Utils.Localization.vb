@@ -5,7 +5,7 @@ Namespace DevExpress.Utils.Localization
     ''' A table of strings keyed by T, filled by PopulateStringTable on first use. Active is the
     ''' instance in use for T.
     ''' </summary>
-    Partial Public MustInherit Class XtraLocalizer(Of T As Structure)
+    Public MustInherit Class XtraLocalizer(Of T As Structure)
         Private ReadOnly _strings As New Dictionary(Of T, String)
         Private _populated As Boolean
 

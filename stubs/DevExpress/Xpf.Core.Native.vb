@@ -8,7 +8,7 @@ Namespace DevExpress.Xpf.Core.Native
     ''' <summary>
     ''' The message box strings; a derived localizer fills its entries in PopulateStringTable.
     ''' </summary>
-    Partial Public Class DXMessageBoxLocalizer
+    Public Class DXMessageBoxLocalizer
         Inherits XtraLocalizer(Of DXMessageBoxStringId)
     End Class
 

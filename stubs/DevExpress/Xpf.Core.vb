@@ -16,7 +16,7 @@ Namespace DevExpress.Xpf.Core
         No
     End Enum
 
-    Partial Public Class DXWindow
+    Public Class DXWindow
         Inherits Window
 
         Public Property ShowIcon As Boolean = True
@@ -26,7 +26,7 @@ Namespace DevExpress.Xpf.Core
     ''' <summary>
     ''' A window that shows its content above one button per command of CommandsSource.
     ''' </summary>
-    Partial Public Class DXDialogWindow
+    Public Class DXDialogWindow
         Inherits DXWindow
 
         Public Property CommandsSource As IEnumerable(Of UICommand)
@@ -63,7 +63,7 @@ Namespace DevExpress.Xpf.Core
         End Function
     End Class
 
-    Partial Public NotInheritable Class ThemeManager
+    Public NotInheritable Class ThemeManager
         Private Sub New()
         End Sub
 
@@ -78,7 +78,7 @@ Namespace DevExpress.Xpf.Core
     ''' <summary>
     ''' Message boxes, shown as the system message box.
     ''' </summary>
-    Partial Public NotInheritable Class DXMessageBox
+    Public NotInheritable Class DXMessageBox
         Private Sub New()
         End Sub
 
@@ -96,7 +96,7 @@ Namespace DevExpress.Xpf.Core
     ''' <summary>
     ''' Button captions of dialog windows, taken from the active message box localizer.
     ''' </summary>
-    Partial Public Class DXDialogWindowMessageBoxButtonLocalizer
+    Public Class DXDialogWindowMessageBoxButtonLocalizer
         Implements IMessageBoxButtonLocalizer
 
         Public Function Localize(result As MessageBoxResult) As String Implements IMessageBoxButtonLocalizer.Localize

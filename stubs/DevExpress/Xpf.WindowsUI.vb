@@ -4,7 +4,7 @@ Imports System.Windows
 Imports DevExpress.Xpf.Core
 
 Namespace DevExpress.Xpf.WindowsUI
-    Partial Public NotInheritable Class WinUIMessageBox
+    Public NotInheritable Class WinUIMessageBox
         Private Sub New()
         End Sub
 
@@ -18,7 +18,7 @@ Namespace DevExpress.Xpf.WindowsUI
         End Function
     End Class
 
-    Partial Public Class WinUIDialogWindow
+    Public Class WinUIDialogWindow
         Inherits DXDialogWindow
     End Class
 End Namespace
